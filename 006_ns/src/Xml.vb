@@ -1,0 +1,2 @@
+Public Class Xml
+End Class

@@ -1,0 +1,3 @@
+Public Interface iLoginTest
+   Function fnLoginTest(ByVal par As clsLoginTestPar) As clsLoginTestRis
+End Interface

@@ -1,0 +1,4 @@
+Partial Class frmMScarico
+    Inherits frmModelloMod
+
+End Class

@@ -1,0 +1,5 @@
+Imports nsDB
+
+<Serializable()> Public Class clsUserInfo
+    Inherits nsControls.clsUserInfo
+End Class

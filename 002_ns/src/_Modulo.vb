@@ -3,7 +3,7 @@ Public Module _Modulo
     ''' Shared container. The clsDati constructors without an explicit iDatiGest resolve it from
     ''' here, so iDatiGest must be registered first.
     ''' </summary>
-    Public ui As New Microsoft.Practices.Unity.UnityContainer
+    Public ui As New Unity.UnityContainer
     Public ndDesignMode As Boolean = True
     Public Enum enLingua
         italiano = 1

@@ -7,23 +7,6 @@ Imports System.Data.SqlClient
 Imports nsServer
 Imports Microsoft.Practices.Unity
 
-Public Enum enMsgType
-    attenzione = 1
-    errore = 2
-    informazione = 3
-    domanda = 4
-End Enum
-''' <summary>
-''' Values are powers of two so buttons can be combined. YesNo is Yes Or No, 2 + 4 = 6.
-''' </summary>
-<Flags()> _
-Public Enum enMsgButton
-    Ok = 1
-    Yes = 2
-    No = 4
-    Cancel = 8
-    YesNo = 6 'Yes or no
-End Enum
 
 Public Interface iRemObject
     Function fnConnetti() As nsServer.clsRemObjectB.clsConnettiRis

@@ -58,7 +58,7 @@ Public Class clsCheckDB
     Private Sub checkNomeTabella()
         ' A table "x" and a table "_x" may not both exist, so every name is tested in both
         ' directions.
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             If tab.name.Substring(0, 1) = "_" Then
                 If _db.lstTab.ContainsKey(tab.name.Substring(1)) Then avvisi.add("Il nome della tabella " & tab.name & " è in conflitto con il nome della tabella " & tab.name.Substring(1))
             Else
@@ -73,7 +73,7 @@ Public Class clsCheckDB
         If Not _db.lstTab.ContainsKey("_settings") Then avvisi.add("La tabella di sistema _settings non è presente nel _db")
     End Sub
     Private Sub checkNomeTabMolti()
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             If Not tab.isUno Then
                 Dim nomeTabPadre = tab.name.Substring(0, tab.name.IndexOf("_"))
                 If Not _db.lstTab.ContainsKey(nomeTabPadre) Then avvisi.add("Tabella padre " & nomeTabPadre & " non trovata")
@@ -81,7 +81,7 @@ Public Class clsCheckDB
         Next
     End Sub
     Private Sub checkCampiObbligatori()
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             ' Only the name, SQL type and nullability of the key columns are checked. Extra
             ' columns are not checked here.
             Dim fields = tab.lstCampi
@@ -105,7 +105,7 @@ Public Class clsCheckDB
         Next
     End Sub
     Private Sub checkNomiCampiUnivociInRecord()
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             ' Children are matched by getParentName, which returns the parent's own name for a
             ' parent table. The parent's fields are therefore included along with all its
             ' children's.
@@ -130,7 +130,7 @@ Public Class clsCheckDB
         Next
     End Sub
     Private Sub checkFK()
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             ' Naming rule: ls_ columns must be smallint and refer to a list named in _list. id_
             ' columns other than id_Padre must be bigint and refer to an existing table "x" or
             ' "_x".
@@ -165,7 +165,7 @@ Public Class clsCheckDB
     Private Sub checkIdUnivoci()
         'Il valore del campo id è unico
         lstId = New Dictionary(Of Long, String)
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             If tab.lstCampi.ContainsKey("id") Then
                 Dim lst As New List(Of Object())
                 _db.fnExeReader(lst, "select id from " & tab.name)
@@ -183,7 +183,7 @@ Public Class clsCheckDB
         'Check max id e max Id in _id
         Dim maxId As Long = -1
         Dim maxId_id As Long = -1
-        For Each tab In _db.lstTab.Values
+        For Each tab As clsSqlTab In _db.lstTab.Values
             If tab.lstCampi.ContainsKey("id") Then
                 If tab.name.Equals("_id", StringComparison.OrdinalIgnoreCase) Then
                     maxId_id = _object.nvl(_db.fnExeScalar("select max(id) from _id"), -1)

@@ -35,14 +35,14 @@ Public Class clsOpStandard
             ' or overwritten.
             If num = 0 Then
                 ' Codes step by 10, leaving room for later entries between them.
-                ndInsertValues(t, "_list", "id", db.fnNewId, "nameList", "trasportoACuraDi", "code", 0, "value", "mittente")
-                ndInsertValues(t, "_list", "id", db.fnNewId, "nameList", "trasportoACuraDi", "code", 10, "value", "destinatario")
-                ndInsertValues(t, "_list", "id", db.fnNewId, "nameList", "trasportoACuraDi", "code", 20, "value", "vettore")
+                t.ndInsertValues("_list", "id", db.fnNewId, "nameList", "trasportoACuraDi", "code", 0, "value", "mittente")
+                t.ndInsertValues("_list", "id", db.fnNewId, "nameList", "trasportoACuraDi", "code", 10, "value", "destinatario")
+                t.ndInsertValues("_list", "id", db.fnNewId, "nameList", "trasportoACuraDi", "code", 20, "value", "vettore")
             End If
             num = _DbTransaction.ndExeScalar(t, "select count(*) from _list where nameList='causaleTrasporto'")
             If num = 0 Then
-                ndInsertValues(t, "_list", "id", db.fnNewId, "nameList", "causaleTrasporto", "code", 0, "value", "vendita")
-                ndInsertValues(t, "_list", "id", db.fnNewId, "nameList", "causaleTrasporto", "code", 10, "value", "passaggio interno")
+                t.ndInsertValues("_list", "id", db.fnNewId, "nameList", "causaleTrasporto", "code", 0, "value", "vendita")
+                t.ndInsertValues("_list", "id", db.fnNewId, "nameList", "causaleTrasporto", "code", 10, "value", "passaggio interno")
             End If
 
             ' Both lists commit together. Until this commit, neither list's seed rows are stored.
@@ -53,7 +53,7 @@ Public Class clsOpStandard
     Public Sub fnRegisterType() Implements nsServer.iOpStandard.fnRegisterType
         ' ContainerControlledLifetimeManager gives one shared clsApp. clsUserInfo has no lifetime
         ' manager, so each resolve builds a new one.
-        ui.RegisterType(Of nsServer.clsApp, modAvvio.clsApp)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager)
+        ui.RegisterType(Of nsServer.clsApp, modAvvio.clsApp)(New Unity.Lifetime.ContainerControlledLifetimeManager)
         ui.RegisterType(Of nsControls.clsUserInfo, modAvvio.clsUserInfo)()
 
     End Sub

@@ -11,7 +11,6 @@ Public Module _object
     ''' <param name="nvlItem"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    <Runtime.CompilerServices.Extension()> _
     Function nvl(item As Object, nvlItem As Object) As Object
         ' Both Nothing and DBNull.Value count as missing.
         If IsNothing(item) OrElse IsDBNull(item) Then

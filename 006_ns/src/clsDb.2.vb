@@ -88,10 +88,31 @@ Public Module ndDb
 
         Function ndGetSchema(ByVal sql As String) As iGetSchemaRis
 
+        ReadOnly Property ndInfo As iInfo
+
         ''' <summary>
         ''' This interface has no members, so the result of ndGetSchema must be cast before use.
         ''' </summary>
         Interface iGetSchemaRis
+            ReadOnly Property ndDt As DataTable
+            Interface iInfoCol
+                ReadOnly Property ndColName As String
+                ReadOnly Property ndOrdinal As Integer
+                ReadOnly Property ndIsKey As Boolean
+                ReadOnly Property ndMaxLength As Integer
+                ReadOnly Property ndNullable As Boolean
+                ReadOnly Property ndPrecision As Integer
+                ReadOnly Property ndProviderType As Integer
+                ReadOnly Property ndScale As Integer
+                ReadOnly Property ndVBType As Type
+            End Interface
+        End Interface
+
+        <EditorBrowsable(EditorBrowsableState.Never)>
+        Interface iInfoDataType
+            ReadOnly Property ndDataType As String
+            ReadOnly Property ndName As String
+            ReadOnly Property ndProviderDbType As Integer
         End Interface
 
         ''' <summary>
@@ -104,6 +125,8 @@ Public Module ndDb
             Sub ndLoadDataTypesInfo()
             Sub ndLoadTablesInfo()
             Sub ndLoadFieldsInfo(Optional ByVal tableName As String = "")
+            ReadOnly Property ndDb As iDb(Of T1, T2, T3, T4)
+            ReadOnly Property ndDataTypes As iInfoDataType()
         End Interface
 
         <EditorBrowsable(EditorBrowsableState.Never)>
@@ -111,7 +134,19 @@ Public Module ndDb
             ReadOnly Property ndFields As iInfoField()
             Default ReadOnly Property ndField(ByVal fieldName As String) As iInfoField
 
+            ReadOnly Property ndDb As iDb(Of T1, T2, T3, T4)
+            ReadOnly Property ndName As String
+
             Interface iInfoField
+                ReadOnly Property ndColName As String
+                ReadOnly Property ndDefault As Object
+                ReadOnly Property ndOrdinal As Integer
+                ReadOnly Property ndNullable As Boolean
+                ReadOnly Property ndPrecision As Integer
+                ReadOnly Property ndScale As Integer
+                ReadOnly Property ndMaxLength As Integer
+                ReadOnly Property ndProviderType As Object
+                ReadOnly Property ndTable As iInfoTable
             End Interface
         End Interface
 

@@ -31,10 +31,10 @@ att1:
             Dim ns As NetworkStream = tcpCl.GetStream
             Dim tcpChnType As enTcpChannelType = ns.ReadByte
             Select Case tcpChnType
-                Case enTcpChannelType.TcpListener
+                Case enTcpChannelType.serverToClient
                     Dim tcpChn As clsTcpChannel(Of T) = Me.ndNewClient(tcpCl)
                     Me.lstClientRx.Add(tcpChn.ndId, tcpChn)
-                Case enTcpChannelType.TcpSender
+                Case enTcpChannelType.clientToServer
                     Dim tcpChn As clsTcpChannel(Of T) = Me.ndNewClient(tcpCl)
                     Me.lstClientTx.Add(tcpChn.ndId, tcpChn)
                     Me.ndTcpListener(tcpChn)

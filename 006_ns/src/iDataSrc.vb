@@ -9,7 +9,7 @@ Public Interface iDataSrc
     ''' <summary>
     ''' informazioni sulle colonne
     ''' </summary>
-    ReadOnly Property lstColInfo() As Dictionary(Of String, clsColInfo)
+    ReadOnly Property lstColInfo() As Dictionary(Of String, nsDB.iDatiGest.clsColInfo)
 
     ''' <summary>
     ''' indica se devo ignorare il top perchè in alcune griglie 

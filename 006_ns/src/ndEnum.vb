@@ -32,6 +32,11 @@ Public Module ndEnum
         ASCII = 0
         UTF8 = 10
         UTF16 = 20
+        Unicode = UTF16
+        ''' <summary>
+        ''' The 8-bit ASCII of the older nsGen functions.
+        ''' </summary>
+        [Default] = ASCII
 
     End Enum
 
@@ -43,6 +48,7 @@ Public Module ndEnum
         modified
         added
         deleted
+        uguali
     End Enum
 
     ''' <summary>
@@ -133,6 +139,35 @@ Public Module ndEnum
         ''' </summary>
         minoreUgualeVal = 90
 
+        ''' <summary>
+        ''' The same types under the names that clsFilter, clsFilterGest and the forms use.
+        ''' </summary>
+        _0_niente = nessuno
+        _10_uguale = ugualeVal
+        _15_diverso = diversoVal
+        _20_contiene = contieneVal
+        _25_nonContiene = nonContieneVal
+        _30_iniziaCon = iniziaPer
+        _40_in = inList
+        _41_nonIn = notInList
+        _50_isNull = isNull
+        _51_isNotNull = notIsNull
+        _60_maggiore = maggioreVal
+        _70_maggioreUguale = maggioreUgualeVal
+        _80_minore = minoreVal
+        _90_minoreUguale = minoreUgualeVal
+        nessunFiltro = nessuno
+        uguale = ugualeVal
+        equal = ugualeVal
+        diverso = diversoVal
+        Contiene = contieneVal
+        nonContiene = nonContieneVal
+        Inizia = iniziaPer
+        maggiore = maggioreVal
+        maggioreUguale = maggioreUgualeVal
+        minore = minoreVal
+        minoreUguale = minoreUgualeVal
+
     End Enum
 
     Public Enum enFilterCategory
@@ -160,6 +195,12 @@ Public Module ndEnum
         ''' e la categoria di tipo da controllare(numerico, stringa, data..)
         ''' </summary>
         colValTipo = 30
+
+        nessunFiltro = nessuno
+        ''' <summary>
+        ''' filtro su un testo o un numero (categoria dei tipi di clsFilterGest)
+        ''' </summary>
+        testoNumero = 40
     End Enum
 
 End Module

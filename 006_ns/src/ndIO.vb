@@ -20,7 +20,7 @@ Public Module ndIO
             ' The relative name is the full path minus the starting folder. The leading separator
             ' is dropped when the starting folder has no trailing backslash.
             Dim nomeRip As String = fi.FullName.Substring(cartellaIniziale.FullName.Length)
-            If nomeRip.StartsWith("\") Then nomeRip = nomeRip.Substring(1)
+            If nomeRip.StartsWith(Path.DirectorySeparatorChar) Then nomeRip = nomeRip.Substring(1)
 
             ' A Nothing filter accepts every file. Files of a folder are listed before its
             ' subfolders.
@@ -31,7 +31,7 @@ Public Module ndIO
 
         For Each di As DirectoryInfo In cartellaCorrente.GetDirectories()
             Dim nomeRip As String = di.FullName.Substring(cartellaIniziale.FullName.Length)
-            If nomeRip.StartsWith("\") Then nomeRip = nomeRip.Substring(1)
+            If nomeRip.StartsWith(Path.DirectorySeparatorChar) Then nomeRip = nomeRip.Substring(1)
 
             ' A rejected folder prunes its whole subtree, and the file filter is never called for
             ' its contents.

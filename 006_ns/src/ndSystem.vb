@@ -19,8 +19,8 @@ Public Module ndSystem
         Dim counterQp As Long
         Dim counterQf As Long
 
-        QueryPerformanceCounter(counterQp)
-        QueryPerformanceFrequency(counterQf)
+        counterQp = Stopwatch.GetTimestamp
+        counterQf = Stopwatch.Frequency
         Return CType(counterQp / counterQf, Decimal)
     End Function
 

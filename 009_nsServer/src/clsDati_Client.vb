@@ -52,7 +52,7 @@ Public Module clsDati_Client
                 For Each c As DataColumn In dr.Table.Columns
                     Dim campo As String = c.ColumnName
                     If ndContains(campiAutomatici, campo, True) Then Continue For
-                    Dim specCampo As clsSqlTab.clsField = db.get_tab(dati.nomeTabella).lstCampi(campo)
+                    Dim specCampo As clsSqlTab.clsField = db.tab(dati.nomeTabella).lstCampi(campo)
                     Select Case specCampo.dataType
                         Case SqlDbType.BigInt, SqlDbType.Bit, SqlDbType.Decimal, SqlDbType.Int, SqlDbType.Float, _
                             SqlDbType.Money, SqlDbType.Real, SqlDbType.SmallInt, SqlDbType.TinyInt, SqlDbType.SmallMoney

@@ -50,7 +50,7 @@ Public Module clsDati_Server
             ' The result keeps the count and order of the submitted records, with Nothing where
             ' the id has no row in the database.
             For nRiga As Integer = 0 To dati.lstRecord.Count - 1
-                Dim id As Long = dati.get_id(nRiga)
+                Dim id As Long = dati.id(nRiga)
                 If hashDR.ContainsKey(id) Then
                     datiRis.lstRecord.Add(hashDR(id))
                 Else

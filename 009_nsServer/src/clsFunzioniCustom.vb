@@ -42,6 +42,11 @@ Public Class clsFunzioniCustom
 		Dim nomeClasse As String = "FP.cls" & nomeTabella
 
 		Try
+			If Not IsNothing(_asmCustom) Then
+				Dim o As Object = _asmCustom.CreateInstance(_asmCustom.GetName.Name & ".cls" & nomeTabella, True)
+				If IsNothing(o) Then Throw New TypeLoadException(nomeClasse)
+				Return o
+			End If
 			Dim percorso As String = ""
 			' Without an HTTP context the library is read from the application folder; in a web
 			' site it is read from the site's bin folder.
@@ -223,6 +228,13 @@ Public Class clsFunzioniCustom
 		modifica
 		nuovo
 		duplica
+		''' <summary>
+		''' The same operations under the names that the reads and the table hooks use: a record read
+		''' for editing (view; Add for the hooks) and a copy (Edit).
+		''' </summary>
+		view = modifica
+		Add = modifica
+		Edit = duplica
 	End Enum
 
 #Region "Elimina"

@@ -318,7 +318,7 @@ Public Class clsRemObjectB
         'elimino anche i figli
         For Each d In dati.lstTabelleMolti.Values
             If d.lstRecord.Count > 0 Then
-                db.fnExeScalar("delete " & d.nomeTabella & " where id in " & ndToString(d.lstRecord, "id"), t)
+                db.fnExeScalar("delete " & d.nomeTabella & " where id in " & d.lstRecord.ndToString("id", Nothing), t)
             End If
         Next
     End Sub
@@ -1014,8 +1014,8 @@ Public Class clsRemObjectB
     End Function
     Private Function getMsgDeleteErr(errori As Dictionary(Of Long, String)) As String
         Dim Ris As String = ""
-        For Each val In errori.Values
-            Ris = Ris & vbCrLf & val
+        For Each errore In errori.Values
+            Ris = Ris & vbCrLf & errore
         Next
 
         Return Ris

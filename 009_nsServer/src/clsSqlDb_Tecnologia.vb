@@ -6,7 +6,7 @@ Public MustInherit Class clsSqlDb_Tecnologia
     Inherits clsSqlDb
     Implements iDatiGest
 
-    Public MustOverride Function fnNewId(ByVal nomeTabella As String) As Long
+    Public MustOverride Function fnNewId(ByVal nomeTabella As String) As Long Implements iDatiGest.fnNewId
 
     Public Sub New(ByVal istanza As String, ByVal database As String, ByVal user As String, ByVal pwd As String, ByVal minPoolSize As Integer, ByVal maxPoolSize As Integer)
         MyBase.New(istanza, database, user, pwd, minPoolSize, maxPoolSize)
@@ -86,7 +86,7 @@ Public MustInherit Class clsSqlDb_Tecnologia
         Return ris
     End Function
 
-    Public Function fnNewRowEx(ByVal nomeTabella As String, ByVal blnFiglio As Boolean) As System.Data.DataRow
+    Public Function fnNewRowEx(ByVal nomeTabella As String, ByVal blnFiglio As Boolean) As System.Data.DataRow Implements iDatiGest.fnNewRowEx
         Return tab(nomeTabella).newRowEx(blnFiglio)
     End Function
 

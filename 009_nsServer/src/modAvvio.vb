@@ -32,7 +32,7 @@ Imports System.Runtime.Serialization.Formatters
 Imports System.Runtime.Serialization.Formatters.Binary
 
 
-Imports nsClientUpdate.nsAppoggio._Appoggio
+Imports ns.nsAppoggio._Appoggio
 
 Imports ns
 Imports ns.A
@@ -60,9 +60,28 @@ Public Module modAvvio
 
     Friend _TicketGest As clsTicketGest
 
-    Private fileSync As nsClientUpdate.nsAppoggio._Appoggio.clsFileSync
+    Private fileSync As ns.nsAppoggio._Appoggio.clsFileSync
 
     Public lockSeriale As New Object
+
+    ''' <summary>
+    ''' The assembly of the custom classes (clsOpStandard, cls&lt;table&gt;) handed to start by the server
+    ''' program; Nothing when they are read from FP.dll.
+    ''' </summary>
+    Friend _asmCustom As Assembly
+
+    ''' <summary>
+    ''' Start of a server program that holds the custom classes itself. With /service, or with no
+    ''' display to show the window on, the server runs until the process is stopped.
+    ''' </summary>
+    Public Sub start(args() As String, asm As Assembly)
+        _asmCustom = asm
+        log = New clsLogManager("ndServer", New iLogWriter() {New clsLogToWindowsEvent(enLogEntryType.Verbose)})
+        log.ndWriteInAllLogWriter(enLogEntryType.Information, "server form starting", "", "")
+        Dim blnService As Boolean = args.Contains("/service") OrElse (Environment.OSVersion.Platform = PlatformID.Unix AndAlso String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")))
+        start(blnService)
+        If blnService Then Threading.Thread.Sleep(Threading.Timeout.Infinite)
+    End Sub
     Public Sub main()
         log = New clsLogManager("ndServer", New iLogWriter() {New clsLogToWindowsEvent(enLogEntryType.Verbose)})
 
@@ -83,7 +102,7 @@ Public Module modAvvio
         _OpStandard.fnRegisterType()
 
 
-        app = ui.Resolve(Of clsApp)()
+        app = _Modulo.ui.Resolve(Of clsApp)()
 
         config.ndLoad(Path.Combine(app.appPath, _configFile))
 
@@ -92,7 +111,8 @@ Public Module modAvvio
         db = New clsSqlDb_Server(config.item("istanza"), config.item("database"), config.item("user"), config.item("pwd"), 5, 50)
 
         db.initialize()
-        ui.BuildUp(db)
+        _Modulo.ui.BuildUp(db)
+        _Modulo.ui.RegisterInstance(Of ns.nsDB.iDatiGest)(db)
 
         If db.lstTab.ContainsKey("_log") Then
             Dim dsLogger As New clsDbSql(config.item("istanza"), config.item("database"), config.item("user"), config.item("pwd"), 1, 10)
@@ -146,10 +166,10 @@ Public Module modAvvio
 
     Private Sub fnRegisterType()
 
-        ui.RegisterType(Of ns.nsDB.iDatiGest, clsSqlDb_Server)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager())
-        ui.RegisterType(Of nsControls.clsUserInfo, clsUserInfo)()
+        _Modulo.ui.RegisterType(Of ns.nsDB.iDatiGest, clsSqlDb_Server)(New Unity.Lifetime.ContainerControlledLifetimeManager())
+        _Modulo.ui.RegisterType(Of nsControls.clsUserInfo, clsUserInfo)()
 
-        ui.RegisterType(Of clsApp, clsApp)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager())
+        _Modulo.ui.RegisterType(Of clsApp, clsApp)(New Unity.Lifetime.ContainerControlledLifetimeManager())
 
     End Sub
 
@@ -177,6 +197,10 @@ Public Module modAvvio
     Private Sub fnCreaOpStandard()
         Dim OpClassName As String = "FP.clsOpStandard"
         Try
+            If Not IsNothing(_asmCustom) Then
+                _OpStandard = _asmCustom.CreateInstance(_asmCustom.GetName.Name & ".clsOpStandard", True)
+                Return
+            End If
             _OpStandard = AppDomain.CurrentDomain.CreateInstanceFromAndUnwrap(My.Application.Info.DirectoryPath & "\FP.dll", OpClassName, True, BindingFlags.Default, Nothing, Nothing, Nothing, Nothing, Nothing)
         Catch ex As Exception
             Throw New Exception("Creazione classe personalizzata non riuscita (" & OpClassName & " in libreria FP" & ")")
@@ -188,7 +212,7 @@ Public Module modAvvio
 
         If IsNothing(refFileSync) Then
             fnSyncModelliServerFolder(clientUpdateFolder)
-            fileSync = New nsClientUpdate.nsAppoggio._Appoggio.clsFileSync(clientUpdateFolder)
+            fileSync = New ns.nsAppoggio._Appoggio.clsFileSync(clientUpdateFolder)
             fileSync.listaFileOrigine = fnLeggiFile(clientUpdateFolder, AddressOf fnIncludiFile, AddressOf fnIncludiCartella)
             refFileSync = RemotingServices.Marshal(fileSync, URI)
         End If
@@ -288,7 +312,7 @@ Public Module modAvvio
             fi.LastWriteTime = chkDiffRis.ndFile.dataUltimaModifica
         Next
         If lstCheckDiff.Count > 0 Then
-            If Not IsNothing(fileSync) Then fileSync.listaFileOrigine = nsClientUpdate.nsAppoggio._Appoggio.fnLeggiFile(clientUpdateFolder, AddressOf fnIncludiFile, AddressOf fnIncludiCartella)
+            If Not IsNothing(fileSync) Then fileSync.listaFileOrigine = ns.nsAppoggio._Appoggio.fnLeggiFile(clientUpdateFolder, AddressOf fnIncludiFile, AddressOf fnIncludiCartella)
         End If
     End Sub
 

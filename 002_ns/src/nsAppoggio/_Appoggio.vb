@@ -59,5 +59,31 @@ Public Module _Appoggio
     Public Delegate Function delLeggiFile(fi As IO.FileInfo, relativeFileName As String) As Boolean
     Public Delegate Function delLeggiCartella(di As IO.DirectoryInfo, relativePath As String) As Boolean
     Public Delegate Sub delTotaliDT(dr As Data.DataRow, node As clsNodeDT)
+
+    ''' <summary>
+    ''' The files of a folder and of its subfolders, named relative to it, that the filters accept.
+    ''' </summary>
+    Public Function fnLeggiFile(cartella As String, leggiFile As delLeggiFile, leggiCartella As delLeggiCartella) As List(Of clsFileInfo)
+        Dim lst As New List(Of clsFileInfo)
+        For Each fi In ndIO.ndReadFolder(cartella, Function(f, n) leggiFile(f, n), Function(d, n) leggiCartella(d, n))
+            lst.Add(New clsFileInfo(fi.nome, fi.dataUltimaModifica))
+        Next
+        Return lst
+    End Function
+
+    ''' <summary>
+    ''' Published by the server for the client updater: the listing of its client-update folder.
+    ''' </summary>
+    Public Class clsFileSync
+        Inherits MarshalByRefObject
+        Public ReadOnly cartella As String
+        Public listaFileOrigine As List(Of clsFileInfo)
+        Public Sub New(cartella As String)
+            Me.cartella = cartella
+        End Sub
+        Public Overrides Function InitializeLifetimeService() As Object
+            Return Nothing
+        End Function
+    End Class
 End Module
 End Namespace

@@ -39,6 +39,17 @@ Public Class clsDatiGestDT
         Return colInfo
     End Function
 
+    ''' <summary>
+    ''' A single DataTable has no other table pointing at it.
+    ''' </summary>
+    Public Function lstTableFieldLinked(ByVal tableName As String) As Dictionary(Of String, List(Of String)) Implements iDatiGest.lstTableFieldLinked
+        Return New Dictionary(Of String, List(Of String))
+    End Function
+
+    Public Function fnCheckFK(ByVal dati As clsDati, ByVal t As SqlClient.SqlTransaction, ByVal soloDeleted As Boolean) As Dictionary(Of String, List(Of DataTable)) Implements iDatiGest.fnCheckFK
+        Return New Dictionary(Of String, List(Of DataTable))
+    End Function
+
     Public Function getColumnsInfo(ByVal nomeTabella As String) As System.Collections.Generic.Dictionary(Of String, iDatiGest.clsColInfo) Implements iDatiGest.getColumnsInfo
         ' Keys compare without case, so lookups need not match the column name's case.
         Dim ris As New Dictionary(Of String, iDatiGest.clsColInfo)(New ndGen.clsCaseInsensitiveEqualityComparer)

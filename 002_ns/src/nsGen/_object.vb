@@ -93,7 +93,7 @@ Public Module _object
     Public Function fnCompareDbObject(ByVal obj1 As Object, ByVal obj2 As Object, ByVal caseInsensitive As Boolean) As Integer
         ' Equality is tested first. Anything that is neither equal nor less returns 1, including
         ' pairs that fnLessDbObject does not check.
-        If ndIsEqual(obj1, obj2, caseInsensitive) = True Then
+        If ns._object.ndIsEqual(obj1, obj2, caseInsensitive) = True Then
             Return 0
         ElseIf fnLessDbObject(obj1, obj2, caseInsensitive) = True Then
             Return -1

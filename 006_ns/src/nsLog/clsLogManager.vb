@@ -63,7 +63,7 @@ Namespace nsLog
             End Get
         End Property
 
-        Public Sub ndWrite(logEntryType As enLogEntryType, operation As String, msg As String, Optional details As String = "")
+        Public Overloads Sub ndWrite(logEntryType As enLogEntryType, operation As String, msg As String, Optional details As String = "")
             ' A duration of -1 marks entries that do not belong to a timed operation.
             ndWrite(False, logEntryType, Now, ndHostName, ndIp, ndSource, operation, msg, details, Nothing, -1)
         End Sub

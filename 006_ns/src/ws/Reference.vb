@@ -225,4 +225,15 @@ Namespace ws
         End Property
     End Class
     
+    Public Delegate Sub ndConnettiCompletedEventHandler(ByVal sender As Object, ByVal e As ndConnettiCompletedEventArgs)
+    Public Delegate Sub ndGetLicenzaCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetLicenzaCompletedEventArgs)
+    Public Delegate Sub ndGetVersionCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetVersionCompletedEventArgs)
+    Public Delegate Sub ndGetVersionTempCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetVersionTempCompletedEventArgs)
+    Public Delegate Sub ndSetNewVersionCompletedEventHandler(ByVal sender As Object, ByVal e As ndSetNewVersionCompletedEventArgs)
+    Public Delegate Sub ndGetUpdateHashCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetUpdateHashCompletedEventArgs)
+    Public Delegate Sub ndGetUpdateFileCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetUpdateFileCompletedEventArgs)
+    Public Delegate Sub ndGetFilesHashCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetFilesHashCompletedEventArgs)
+    Public Delegate Sub ndGetFileCompletedEventHandler(ByVal sender As Object, ByVal e As ndGetFileCompletedEventArgs)
+    Public Delegate Sub ndSendFileCompletedEventHandler(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+
 End Namespace

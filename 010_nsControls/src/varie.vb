@@ -1,0 +1,25 @@
+''' <summary>Base dei gestori documentali del client (nsClient.clsDocGest); registrata in Unity.</summary>
+Public Class clsDocGest
+End Class
+
+''' <summary>Funzioni di utilità dei controlli (nessuna è chiamata dai form; il modulo è solo importato).</summary>
+Public Module modUtility
+End Module
+
+''' <summary>Form base di tutti i form del client.</summary>
+Public Class frmBase
+    Inherits Form
+End Class
+
+''' <summary>ToolStrip dei form (menu in basso nei form di modifica, barra dei form lista).</summary>
+Public Class toolStripExt
+    Inherits ToolStrip
+    Public Sub New()
+        MyBase.New()
+    End Sub
+End Class
+
+''' <summary>MenuStrip del form principale.</summary>
+Public Class menuStripExt
+    Inherits MenuStrip
+End Class

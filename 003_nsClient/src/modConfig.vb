@@ -166,7 +166,7 @@ End Class
 
 Public Class clsSettingsGest
     Implements nsControls.iSettingsGest
-    Private _mdb As New nsPar.clsMdbPar(IO.Path.Combine(app.path, "Settings.mdb"))
+    Private _mdb As New ns.clsParMdb(IO.Path.Combine(app.path, "Settings.mdb"))
     Private _db As clsSqlDb_Tecnologia
     Private _user As nsControls.clsUserInfo
     Private _ro As iRemObject
@@ -222,7 +222,7 @@ Public Class clsSettingsGest
         ' in the _Settings table, saved through the server.
         If app.user.isPrg Then
             Dim valore() As Byte = obj.get_settings(True)
-            _mdb.write("valore", "settings", "chiave", key, valore)
+            _mdb.ndWrite("valore", "settings", "chiave", key, valore)
         Else
             Dim valore() As Byte = obj.get_settings(False)
             Dim cm As New SqlCommand("Select id from _Settings where id_users=" & _user.id & " and chiave=@chiave")
@@ -250,7 +250,7 @@ Public Class clsSettingsGest
     Public Sub load(ByVal key As String, ByVal obj As nsControls.iSettings, Optional ByVal onlyAdmin As Boolean = False) Implements nsControls.iSettingsGest.load
         ' The local file is always applied first. For non-isPrg users the database value is
         ' applied after it, so it is the one that ends up on the control.
-        obj.set_settings(True, _mdb.read("valore", "settings", "chiave", key))
+        obj.set_settings(True, _mdb.ndRead("valore", "settings", "chiave", key))
         ' With onlyAdmin set, only the local file is read, whoever the user is.
         If onlyAdmin = False AndAlso app.user.isPrg = False Then
             Dim cm As New SqlCommand("select valore from _Settings where id_users=" & _user.id & " and chiave=@chiave")

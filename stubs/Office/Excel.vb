@@ -492,10 +492,10 @@ Namespace Excel
         ''' <summary>Keeps the values of the used part of this range for the next Insert.</summary>
         Public Sub Copy()
             Dim b = If(Sheet.UsedBounds(), {R1, C1, R1, C1})
-            Dim r2 = Math.Min(R2, Math.Max(b(2), R1)), c2 = Math.Min(C2, Math.Max(b(3), C1))
-            Dim block(r2 - R1, c2 - C1) As Object
-            For r = R1 To r2
-                For c = C1 To c2
+            Dim rLast = Math.Min(R2, Math.Max(b(2), R1)), cLast = Math.Min(C2, Math.Max(b(3), C1))
+            Dim block(rLast - R1, cLast - C1) As Object
+            For r = R1 To rLast
+                For c = C1 To cLast
                     block(r - R1, c - C1) = Sheet.GetCell(r, c)
                 Next
             Next

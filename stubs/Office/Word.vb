@@ -217,7 +217,7 @@ Namespace Word
         Friend Sub New(app As Application, filePath As String)
             Me.App = app
             Me.FilePath = filePath
-            Name = If(filePath Is Nothing, Application.NewName(), IO.Path.GetFileName(filePath))
+            Name = If(filePath Is Nothing, Word.Application.NewName(), IO.Path.GetFileName(filePath))
             Main = New Story(Me, WdStoryType.wdMainTextStory)
         End Sub
 
@@ -542,7 +542,8 @@ Namespace Word
             If DataSource.LastRecord > 0 Then last = Math.Min(last, DataSource.LastRecord + 1)
             Dim template = _doc.Main.Text
             Dim sb As New StringBuilder
-            For r = DataSource.FirstRecord + 1 To last
+            For rec = DataSource.FirstRecord + 1 To last
+                Dim r = rec
                 sb.Append(Regex.Replace(template, "«([^»]+)»",
                     Function(f)
                         If Not fields.ContainsKey(f.Groups(1).Value) Then Throw New InvalidOperationException("Campo " & f.Value & " assente nell'origine dati")

@@ -194,6 +194,13 @@ Public MustInherit Class ndControlloSingolo
         fnAggiornaAspetto(enAggiornaAspetto.tutto)
     End Sub
 
+    ''' <summary>True se l'ultimo valore dato non era convertibile.</summary>
+    Protected ReadOnly Property erroreFormato As Boolean
+        Get
+            Return _errFormato IsNot Nothing
+        End Get
+    End Property
+
     ''' <summary>Testo da mostrare per il valore v (evBeforeFormat, poi lista o formato italiano).</summary>
     Protected Function fnTesto(ByVal v As Object) As String
         Dim e As New beforeFormatEventArgs(v)
@@ -355,7 +362,7 @@ Public MustInherit Class ndControlloSingolo
         lbl.ForeColor = If(_obbligatorio, Color.DarkBlue, SystemColors.ControlText)
         Dim err As clsErrore = getErr()
         If editor Is Nothing Then Exit Sub
-        If err.tipo <> enTipoErrore.nessuno AndAlso (err Is _errFormato OrElse err Is _errEsterno OrElse Not isNuovoVuoto) Then
+        If err.tipo <> enTipoErrore.nessuno Then
             editor.BackColor = Color.MistyRose
             tt.SetToolTip(editor, err.descr)
         Else
@@ -364,12 +371,6 @@ Public MustInherit Class ndControlloSingolo
         End If
     End Sub
 
-    ''' <summary>Un obbligatorio vuoto non ancora toccato non si colora (si vede solo al salvataggio).</summary>
-    Private ReadOnly Property isNuovoVuoto As Boolean
-        Get
-            Return Not isModified
-        End Get
-    End Property
 #End Region
 
     ''' <summary>All'ingresso mostra il motivo del blocco o l'errore nel messaggio del form.</summary>

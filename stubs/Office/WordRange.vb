@@ -338,9 +338,9 @@ Namespace Word
                 Dim p1 = st.Text.Length, n = 0
                 Dim i = If(Wrap = WdFindWrap.wdFindStop AndAlso _r.P1 > _r.P0, _r.P0, 0)
                 If Wrap = WdFindWrap.wdFindStop AndAlso _r.P1 > _r.P0 Then p1 = _r.P1
-                Dim repl = Story.Normalize(If(Replacement.Text, ""), False)
                 i = st.Text.IndexOf(Text, i, cmp)
                 While i >= 0 AndAlso i + Text.Length <= p1
+                    Dim repl = Story.Normalize(If(Replacement.Text, ""), st.InCell(i))
                     st.Edit(i, i + Text.Length, repl)
                     p1 += repl.Length - Text.Length
                     n += 1

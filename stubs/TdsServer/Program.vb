@@ -137,6 +137,8 @@ Module Program
             Scrivi(io, s, s.Batch(CStr(pars(0).Valore), pars.Skip(2).ToDictionary(Function(p) p.Nome.ToLowerInvariant())), &HFF)
         ElseIf nome.StartsWith("#") Then
             io.Messaggio(2812, "Could not find stored procedure '" & nome & "'.") : io.Done(3, 0, &HFF)
+        ElseIf nome.StartsWith("sp_refresh", StringComparison.OrdinalIgnoreCase) Then
+            ' sp_refreshview / sp_refreshsqlmodule: PostgreSQL keeps the definitions current itself
         Else
             Scrivi(io, s, {s.Procedura(nome, pars)}.ToList(), &HFF)
             For k = 0 To pars.Count - 1

@@ -93,6 +93,8 @@ Public Class Sessione
             Next
         Catch ex As SqlErr
             ris.Add(New Risultato With {.Err = ex})
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is NotSupportedException
+            ris.Add(New Risultato With {.Err = New SqlErr(102, "Incorrect syntax: " & ex.Message)}) ' what the stand-in can't translate
         End Try
         Return ris
     End Function

@@ -66,6 +66,9 @@ Public Module Sql
                 Dim w = s.Substring(i, j - i)
                 If c = "@"c AndAlso Not w.StartsWith("@@") Then r.Add(New Tok("P"c, w)) Else Nome(r, w, False, unisci)
                 i = j
+            ElseIf c = "0"c AndAlso (c2 = "x"c OrElse c2 = "X"c) Then ' binary literal 0x…
+                Dim m = Regex.Match(s.Substring(i + 2), "^[0-9a-fA-F]*")
+                r.Add(New Tok("R"c, "'\x" & m.Value & "'::bytea")) : i += 2 + m.Length
             ElseIf Char.IsDigit(c) OrElse (c = "."c AndAlso Char.IsDigit(c2)) Then
                 Dim m = Regex.Match(s.Substring(i), "^(\d*\.?\d*([eE][-+]?\d+)?)")
                 r.Add(New Tok("N"c, m.Value)) : i += m.Length
@@ -275,12 +278,12 @@ Public Module Sql
         If Not ts(j).Kw("join") Then Return
         Dim o = Trova(ts, j + 1, ts.Count, Function(x) x.Kw("on"))
         Dim w = Trova(ts, o + 1, ts.Count, Function(x) x.Kw("where"))
-        Dim r As New List(Of Tok) From {ts(0), ts(1), R("as"), ts(a)}
-        r.AddRange(ts.GetRange(2, f - 1))                       ' SET … FROM
-        r.AddRange(ts.GetRange(j + 1, o - j - 1)) : r.Add(R("where"))
-        r.AddRange(ts.GetRange(o + 1, w - o - 1))
-        If w < ts.Count Then r.Add(R("and (")) : r.AddRange(ts.GetRange(w + 1, ts.Count - w - 1)) : r.Add(R(")"))
-        ts.Clear() : ts.AddRange(r)
+        Dim nuovi As New List(Of Tok) From {ts(0), ts(1), R("as"), ts(a)}
+        nuovi.AddRange(ts.GetRange(2, f - 1))                       ' SET … FROM
+        nuovi.AddRange(ts.GetRange(j + 1, o - j - 1)) : nuovi.Add(R("where"))
+        nuovi.AddRange(ts.GetRange(o + 1, w - o - 1))
+        If w < ts.Count Then nuovi.Add(R("and (")) : nuovi.AddRange(ts.GetRange(w + 1, ts.Count - w - 1)) : nuovi.Add(R(")"))
+        ts.Clear() : ts.AddRange(nuovi)
     End Sub
 
     ''' <summary>CREATE TABLE: T-SQL types → PostgreSQL, identity, #temp; the declared names and types go into comments.</summary>

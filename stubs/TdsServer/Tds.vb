@@ -137,6 +137,7 @@ Public Class TdsIo
     End Sub
 
     Public Sub TypeInfo(c As Col)
+        If Fisso(c) Then B(FissoCod(c)) : Return
         B(c.Tipo)
         Select Case c.Tipo
             Case &H26, &H68, &H6D, &H6F, &H24 : B(CByte(c.Len))
@@ -155,9 +156,28 @@ Public Class TdsIo
         Next
     End Sub
 
+    ''' <summary>A NOT NULL int, bit, float or datetime goes as its fixed-length type, as SQL Server sends it.</summary>
+    Private Shared Function Fisso(c As Col) As Boolean
+        Return Not c.Nullable AndAlso {&H26, &H68, &H6D, &H6F}.Contains(c.Tipo)
+    End Function
+    Private Shared Function FissoCod(c As Col) As Byte
+        Select Case c.Tipo
+            Case &H26 : Return If(c.Len = 1, &H30, If(c.Len = 2, &H34, If(c.Len = 4, &H38, &H7F)))
+            Case &H68 : Return &H32
+            Case &H6D : Return If(c.Len = 4, &H3B, &H3E)
+            Case Else : Return &H3D
+        End Select
+    End Function
+
     ''' <summary>One value in the column's TDS type (Nothing or DBNull = NULL).</summary>
     Public Sub Valore(c As Col, v As Object)
         Dim nullo = v Is Nothing OrElse TypeOf v Is DBNull
+        If Fisso(c) AndAlso Not nullo Then
+            Dim t = outp.Length
+            Valore(New Col(c.Tipo, c.Len), v)
+            Dim d = outp.ToArray() : outp.SetLength(t) : B(d.Skip(CInt(t) + 1).ToArray()) ' without the length byte
+            Return
+        End If
         Select Case c.Tipo
             Case &H26
                 If nullo Then B(0) : Return

@@ -1,4 +1,5 @@
 -- Stand-in for SQL Server: the PostgreSQL objects that the translated T-SQL relies on. Run once per cluster as superuser (psql -f).
+set client_min_messages = warning;
 create schema if not exists tsql;
 create schema if not exists master;
 create extension if not exists citext schema tsql;
@@ -63,5 +64,19 @@ returns setof tsql.columns language sql stable as
 $$select * from tsql.columns where ($3 is null or table_name = $3::tsql.citext) and ($4 is null or column_name = $4::tsql.citext)
   order by table_name, ordinal_position$$;
 
+-- sys.objects: the views and routines of the current database, as ndRefreshDefinition lists them (sp_refresh* are no-ops here)
+create or replace view tsql.objects as
+select coalesce(obj_description(c.oid, 'pg_class'), c.relname)::tsql.citext as name, 'V'::tsql.citext as type, 0 as is_ms_shipped
+from pg_class c where c.relkind = 'v' and c.relnamespace = current_schema()::regnamespace
+union all
+select p.proname::tsql.citext, (case p.prokind when 'p' then 'P' else 'FN' end)::tsql.citext, 0
+from pg_proc p where p.pronamespace = current_schema()::regnamespace;
+
 grant usage on schema tsql to public;
+grant select on all tables in schema tsql to public;
 grant usage, create on schema master to public;
+
+-- LIKE on a number, as T-SQL converts it to a string
+create or replace function tsql.like(anynonarray, text) returns boolean language sql immutable as 'select $1::text like $2';
+drop operator if exists tsql.~~ (anynonarray, text);
+create operator tsql.~~ (leftarg = anynonarray, rightarg = text, function = tsql.like);

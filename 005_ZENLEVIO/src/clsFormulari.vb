@@ -129,7 +129,7 @@ Public Class clsFormulari
 
 
     ' A verified weight needs pesoDaVerificare to be ticked.
-    If dati.record("pesoDaVerificare") = False AndAlso Not IsDBNull(dati.record("quantitaKgVerificato")) Then
+    If _object.nvl(dati.record("pesoDaVerificare"), False) = False AndAlso Not IsDBNull(dati.record("quantitaKgVerificato")) Then
       ris.lstCampiErrori.Add(dati.id, "quantitaKgVerificato", "Spuntare il campo 'peso da verificare' se si vuole inserire questo valore")
     End If
 

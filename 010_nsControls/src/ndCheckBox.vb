@@ -44,6 +44,10 @@ Public Class ndCheckBox
         chk.AutoCheck = editabile
     End Sub
 
+    Protected Overrides Function coloreSfondo(ByVal editabile As Boolean) As Color
+        Return Color.Transparent
+    End Function
+
     Private Sub chk_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chk.CheckedChanged
         If inMostra Then Exit Sub
         fnNuovoValore(chk.Checked)

@@ -39,7 +39,7 @@ Public MustInherit Class ndControlloSingolo
     Public Event evEnter(ByVal sender As Object, ByVal e As EventArgs)
 
     Protected lbl As New Label
-    Protected tt As New ToolTip
+    Private tt As ToolTip
     Private _lblWidth As Integer = 100
     Private _stato As New clsStato
     Private _visualizzaMessaggio As delVisualizzaMessaggio
@@ -181,7 +181,7 @@ Public MustInherit Class ndControlloSingolo
     Protected Sub fnNuovoValore(ByVal v As Object)
         Dim ris As Object = Nothing
         _errEsterno = Nothing
-        If fnConverti(v, tipoColonna, ris) Then
+        If Not TypeOf v Is clsValoreNonInLista AndAlso fnConverti(v, tipoColonna, ris) Then
             _errFormato = Nothing
             _value = ris
             If _aggAutomatico Then
@@ -189,7 +189,7 @@ Public MustInherit Class ndControlloSingolo
                 RaiseEvent evDataValueChanged(Me, EventArgs.Empty)
             End If
         Else
-            _errFormato = New clsErrore(enTipoErrore.bloccante, "Valore non valido: " & CStr(v))
+            _errFormato = New clsErrore(enTipoErrore.bloccante, "Valore non valido: " & Convert.ToString(v))
         End If
         fnAggiornaAspetto(enAggiornaAspetto.tutto)
     End Sub
@@ -356,6 +356,11 @@ Public MustInherit Class ndControlloSingolo
         End Get
     End Property
 
+    ''' <summary>Sfondo dell'editor senza errori.</summary>
+    Protected Overridable Function coloreSfondo(ByVal editabile As Boolean) As Color
+        Return If(editabile, SystemColors.Window, SystemColors.Control)
+    End Function
+
     ''' <summary>Colori: etichetta blu se obbligatorio, editor rosso se in errore, grigio se bloccato.</summary>
     Public Sub fnAggiornaAspetto(ByVal tipo As enAggiornaAspetto) Implements iCtlAssociato.fnAggiornaAspetto
         fnImpostaEditabile(editabile)
@@ -364,14 +369,26 @@ Public MustInherit Class ndControlloSingolo
         If editor Is Nothing Then Exit Sub
         If err.tipo <> enTipoErrore.nessuno Then
             editor.BackColor = Color.MistyRose
-            tt.SetToolTip(editor, err.descr)
+            fnToolTip(err.descr)
         Else
-            editor.BackColor = If(editabile, SystemColors.Window, SystemColors.Control)
-            tt.SetToolTip(editor, If(_stato.lstBlocchi.Count > 0, _stato.lstBlocchi.Values.First, ""))
+            editor.BackColor = coloreSfondo(editabile)
+            fnToolTip(If(_stato.lstBlocchi.Count > 0, _stato.lstBlocchi.Values.First, ""))
         End If
     End Sub
 
 #End Region
+
+    ''' <summary>Suggerimento sull'editor (creato solo quando c'è qualcosa da dire).</summary>
+    Private Sub fnToolTip(ByVal testo As String)
+        If tt Is Nothing AndAlso testo = "" Then Exit Sub
+        If tt Is Nothing Then tt = New ToolTip
+        tt.SetToolTip(editor, testo)
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso tt IsNot Nothing Then tt.Dispose()
+        MyBase.Dispose(disposing)
+    End Sub
 
     ''' <summary>All'ingresso mostra il motivo del blocco o l'errore nel messaggio del form.</summary>
     Protected Overrides Sub OnEnter(ByVal e As EventArgs)

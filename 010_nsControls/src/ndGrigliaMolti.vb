@@ -201,6 +201,10 @@ Public Class ndGrigliaMolti
         End If
     End Sub
 
+    Private Sub Me_ColumnWidthChanged(ByVal sender As Object, ByVal e As DataGridViewColumnEventArgs) Handles Me.ColumnWidthChanged
+        lstLarghezze(e.Column.Name) = e.Column.Width
+    End Sub
+
     Private Sub Me_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles Me.DataError
         e.ThrowException = False
     End Sub

@@ -21,7 +21,6 @@ Public Class ndTextBox
         btnSfoglia.Text = "..."
         btnSfoglia.Visible = False
         btnSfoglia.TabStop = False
-        btnSfoglia.FlatStyle = FlatStyle.System
         Controls.Add(txt)
         Controls.Add(btnSfoglia)
         fnLayout()

@@ -574,7 +574,8 @@ Namespace Word
                 Dim line = lines(n)
                 If line.StartsWith("#") AndAlso Not line.StartsWith("##") Then
                     Dim word = line.Split(" "c)(0), rest = line.Substring(word.Length).Trim
-                    Select Case If(block Is Nothing, word, If(word = "#end" OrElse (block = "#table" AndAlso word = "#row"), word, "?"))
+                    Dim allowed = If(block Is Nothing, word <> "#end" AndAlso word <> "#row", word = "#end" OrElse (block = "#table" AndAlso word = "#row"))
+                    Select Case If(allowed, word, "?")
                         Case "#protect" : doc.Protection = rest
                         Case "#shape", "#table", "#header", "#footer" : block = word : arg = rest : buf.Clear()
                         Case "#row" : pendingRow = rest

@@ -33,10 +33,6 @@ Namespace Word
         End Function
 
         Friend Sub Track(r As Range)
-            For Each w In _live
-                Dim t As Range = Nothing
-                If w.TryGetTarget(t) AndAlso t Is r Then Return
-            Next
             _live.Add(New WeakReference(Of Range)(r))
         End Sub
 
@@ -237,6 +233,7 @@ Namespace Word
 
     Public Class Selection
         Inherits Word.Range
+        Private ReadOnly _tracked As New HashSet(Of Story)
 
         Friend Sub New()
             MyBase.New(Nothing, 0, 0)
@@ -246,7 +243,7 @@ Namespace Word
             Story = st
             Me.P0 = p0
             Me.P1 = p1
-            st.Track(Me)
+            If _tracked.Add(st) Then st.Track(Me)
         End Sub
 
         Public ReadOnly Property Range As Word.Range

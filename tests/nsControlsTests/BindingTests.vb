@@ -223,6 +223,9 @@ Public Class BindingTests
         Assert.Equal("alfa", t.Text)
         t.Text = "beta"
         Assert.Equal("B", dati("cer"))
+        t.Text = "zeta"
+        Assert.Equal(enTipoErrore.bloccante, t.getErr.tipo)
+        Assert.Equal("B", dati("cer"))
         Assert.Equal(1, lista.fnFind("id", "B").Length)
     End Sub
 

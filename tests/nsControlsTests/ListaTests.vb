@@ -42,7 +42,7 @@ Public Class ListaTests
             Dim g As New ndGriglia
             f.Controls.Add(g)
             f.Show()
-            Dim dgv As clsGriglia = g.p
+            Dim dgv As clsGriglia = Unity.UnityContainerExtensions.BuildUp(Of ndGriglia)(ns._Modulo.ui, g).p
             Dim ds As New clsDataSourceDT
             ds.fnAssocia(fnTabella())
             dgv.ndDataSource = ds
@@ -59,6 +59,8 @@ Public Class ListaTests
             Assert.Equal(0, dgv.getSelectedRowIndex)
             Assert.Equal("Rossetti snc", dgv.getValue(1, "ragioneSociale"))
             DirectCast(ds, iDataSync).fnDataSync(enDataSyncType.elimina, 2)
+            Assert.Equal(2, cambi)
+            Assert.Equal(2L, dgv.getSelectedId)
             f.Close()
         End Using
     End Sub

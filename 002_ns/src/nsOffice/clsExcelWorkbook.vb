@@ -12,6 +12,10 @@ Public Class clsExcelWorkbook
         formula
         formulaLocal
         value
+        ''' <summary>
+        ''' The values, into cells that keep the template's formatting.
+        ''' </summary>
+        keepStyle
     End Enum
 
     Public Sub New(ExcelApp As clsExcelApp, workbook As Excel.Workbook)
@@ -131,7 +135,7 @@ Public Class clsExcelWorkbook
                 _base.ActiveSheet.Range(rng).Formula = arr
             Case enPasteArrayType.formulaLocal
                 _base.ActiveSheet.Range(rng).FormulaLocal = arr
-            Case enPasteArrayType.value
+            Case enPasteArrayType.value, enPasteArrayType.keepStyle
                 _base.ActiveSheet.Range(rng).Value = arr
         End Select
         ' AutoFit resizes every column of the active sheet, not only the pasted ones.

@@ -387,9 +387,9 @@ Partial Public Class frmModelloMod
             ' This reads the "created" column of the first record to choose the sync type, so
             ' s.dati must hold at least one record after the save.
             If s.dati.record(0)("created") Then
-                ctrl.fnDataSync(enDataSyncType.created, s.dati.id)
+                ctrl.fnDataSync(nsControls.enDataSyncType.created, s.dati.id)
             Else
-                ctrl.fnDataSync(enDataSyncType.modified, s.dati.id)
+                ctrl.fnDataSync(nsControls.enDataSyncType.modified, s.dati.id)
             End If
 
         Next

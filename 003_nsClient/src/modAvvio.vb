@@ -62,7 +62,7 @@ Public Module modAvvio
 		If app(1) <> "23" Then
 			MsgBox("File non eseguibile direttamente; eseguire il file " + app.name.Substring(2))
 			Application.Exit()
-			Return
+			Environment.Exit(0)
 		End If
 
 		' -- carico file config
@@ -72,7 +72,7 @@ Public Module modAvvio
 	End Sub
 
 	Public Sub fnInitializeApplicationConnect()
-		Dim tipoRemObjB As Type = GetType(clsRemObjectB)
+		Dim tipoRemObjB As Type = GetType(nsServer.clsRemObject)
 		Dim infoConnRis As clsRemObjectB.clsConnettiRis
 		Dim istanza As String
 		Dim mars As Boolean
@@ -87,7 +87,7 @@ Public Module modAvvio
 		infoConnRis = RO.fnConnetti
 		app.user = _Modulo.ui.Resolve(Of clsUserInfo)()
 		app.user.fnInitialize(-1, "", infoConnRis.ticket, infoConnRis.lstLogin)
-		pwd = ndToStr(ndDecrypt(infoConnRis.infoDb.pwdCrypt))
+		pwd = _byteArray.ndToStr(_byteArray.ndDecrypt(infoConnRis.infoDb.pwdCrypt))
 
 		' -- imposto nome database
 		istanza = infoConnRis.infoDb.istanza

@@ -235,10 +235,10 @@ Public Class clsSettingsGest
                 dati = _db.fnReadRecordEx("_Settings", id, Nothing)
             Else
                 dati = _db.fnNewRecordEx("_Settings", RO.fnNewId)
-                dati.set_record("id_users", _user.id)
-                dati.set_record("chiave", key)
+                dati.record("id_users") = _user.id
+                dati.record("chiave") = key
             End If
-            dati.set_record("valore", valore)
+            dati.record("valore") = valore
             Dim risSal As clsFunzioniCustom.clsSalvaRis = _ro.fnSaveRecord(dati, dati, Nothing)
             ' Any result other than salvato only shows a message. The caller is not told that
             ' the save failed.

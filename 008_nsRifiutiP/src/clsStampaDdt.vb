@@ -26,8 +26,8 @@ Public Class clsStampaDdt
         Dim mezzoTrasporto As enTrasportoACuraDi
         Dim causale As enCausaleTrasporto
 
-        DR = modAvvio.db.fnExeDR("Select D.* from ddt D where D.id=" & _id)
-        dt = modAvvio.db.fnExeDT("Select DA.* from ddt_articoli DA where DA.id_padre=" & _id & " order by DA.nRiga")
+        DR = nsClient.modAvvio.db.fnExeDR("Select D.* from ddt D where D.id=" & _id)
+        dt = nsClient.modAvvio.db.fnExeDT("Select DA.* from ddt_articoli DA where DA.id_padre=" & _id & " order by DA.nRiga")
 
         'Destinatario=Committente
         valori = New Dictionary(Of String, String)(New ndGen.clsCaseInsensitiveEqualityComparer)
@@ -67,10 +67,10 @@ Public Class clsStampaDdt
         'causale trasporto
         causale = CType(DR.Item("ls_causaleTrasporto"), enCausaleTrasporto)
         ' Only the two handled causes are accepted; any other value throws.
-        If causale = enCausaleTrasporto.VenditaAcquisto Then
+        If causale = enCausaleTrasporto.vendita Then
             valori.Add("$causVend$", "X")
             valori.Add("$causInt$", " ")
-        ElseIf causale = enCausaleTrasporto.Intestatario Then
+        ElseIf causale = enCausaleTrasporto.passaggioInterno Then
             valori.Add("$causVend$", " ")
             valori.Add("$causInt$", "X")
         Else

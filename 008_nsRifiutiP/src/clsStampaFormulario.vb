@@ -25,8 +25,8 @@ Public Class clsStampaFormulario
         Dim d As String
         Dim classeP As String
 
-        DRProduttore = modAvvio.db.fnExeDR("Select Top 1 * from defaultValue")
-        DRformulario = modAvvio.db.fnExeDR("Select F.*,Lsf.value as statoFisicoDesc,Lcp.value as classePericolositaDesc from formulari F " _
+        DRProduttore = nsClient.modAvvio.db.fnExeDR("Select Top 1 * from defaultValue")
+        DRformulario = nsClient.modAvvio.db.fnExeDR("Select F.*,Lsf.value as statoFisicoDesc,Lcp.value as classePericolositaDesc from formulari F " _
                         & "left join _list Lsf on Lsf.nameList='statoFisico' and Lsf.code=F.statoFisico " _
                         & "left join _list Lcp on Lcp.nameList='classePericolosita' and Lcp.code=F.classePericolosita where F.id=" & _idFormulari)
 

@@ -1,4 +1,4 @@
-Imports ns = nsClient
+Imports nsC = nsClient
 
 Partial Public Class frmAvvio
 
@@ -15,20 +15,20 @@ Partial Public Class frmAvvio
         ' container.
         MyBase.fnRegisterType()
 
-        ui.RegisterType(Of nsControls.clsUserInfo, clsUserInfo)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager)
-        ui.RegisterType(Of ns.clsUserInfo, clsUserInfo)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager)
+        ui.RegisterType(Of nsControls.clsUserInfo, clsUserInfo)(New Unity.Lifetime.ContainerControlledLifetimeManager)
+        ui.RegisterType(Of nsC.clsUserInfo, clsUserInfo)(New Unity.Lifetime.ContainerControlledLifetimeManager)
 
         'gestione documenale
-        ui.RegisterType(Of nsControls.clsDocGest, clsDocGest)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager)
-        ui.RegisterType(Of ns.clsDocGest, clsDocGest)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager)
-        ui.RegisterType(Of ns.clsApp, clsApp)(New Microsoft.Practices.Unity.ContainerControlledLifetimeManager)
+        ui.RegisterType(Of nsControls.clsDocGest, clsDocGest)(New Unity.Lifetime.ContainerControlledLifetimeManager)
+        ui.RegisterType(Of nsC.clsDocGest, clsDocGest)(New Unity.Lifetime.ContainerControlledLifetimeManager)
+        ui.RegisterType(Of nsC.clsApp, clsApp)(New Unity.Lifetime.ContainerControlledLifetimeManager)
 
     End Sub
 
     Protected Overrides Sub fnInitializeApplicationReadConfig()
         MyBase.fnInitializeApplicationReadConfig()
 
-        app = ns.app
+        app = nsC.app
     End Sub
 
     Protected Overrides Sub fnInitializeApplicationConnect()
@@ -71,6 +71,7 @@ Partial Public Class frmAvvio
         ElseIf Now.Date > Deadline.AddDays(-30) Then
             MsgBox("Attenzione: il programma scadrà il " & Deadline.ToString("dd MMMM yyyy") & ". Contattare il fornitore.", MsgBoxStyle.Exclamation, "Attenzione")
         End If
+        Return True
     End Function
 
 #Region " Main Menu "

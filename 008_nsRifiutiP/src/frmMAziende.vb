@@ -19,14 +19,14 @@ Public Class frmMAziende
 
         ' lstPar can be Nothing; focus moves to the sites grid only when a "sedi" parameter is
         ' passed.
-        If Not IsNothing(CType(Me, clsVistaModello).lstPar) AndAlso CType(Me, clsVistaModello).lstPar.ContainsKey("sedi") Then aziende_sedi.Focus()
+        If Not IsNothing(s.lstPar) AndAlso s.lstPar.ContainsKey("sedi") Then aziende_sedi.Focus()
 
     End Sub
 
     Public Overrides Function fnSalva() As nsClient.frmModelloMod.clsSalvaRis
         Dim salvaRis As clsSalvaRis = MyBase.fnSalva
         ' The companies list is cleared after every save, whatever the result.
-        Me.m_cntrSource.aziende.fnClear()
+        l.aziende.fnClear()
         Return salvaRis
 
     End Function
@@ -37,10 +37,10 @@ Public Class frmMAziende
         Dim idComune As Long = modAvvio.app.frm.fnApriFormVista_Ricerca(GetType(frmVComuni))
         If idComune > 0 Then
             ' drComune(0) relies on the picked id being present in the municipalities list.
-            Dim drComune As DataRow() = Me.m_cntrSource.comuni.fnFind("id", idComune.ToString)
+            Dim drComune As DataRow() = l.comuni.fnFind("id", idComune.ToString)
             ' Row indexes at or past the filtered record count mean the click was on the empty
             ' new-row line, so a new record is built instead of overwriting one.
-            If e.rowIndex < Me.aziende_sedi.ndDati.lstRecordF.Count Then
+            If e.rowIndex < Me.aziende_sedi.ndDati.lstRecordF(False).Count Then
                 Me.aziende_sedi.ndDati.record(e.rowIndex).item("CAP") = drComune(0).item("CAP")
                 Me.aziende_sedi.ndDati.record(e.rowIndex).item("comune") = drComune(0).item("comune")
                 Me.aziende_sedi.ndDati.record(e.rowIndex).item("provincia") = drComune(0).item("provincia")
@@ -48,7 +48,7 @@ Public Class frmMAziende
                 Me.aziende_sedi.ndDati.record(e.rowIndex).item("istatProvincia") = drComune(0).item("istatProvincia")
                 Me.aziende_sedi.ndDati.record(e.rowIndex).item("indirizzo") = drComune(0).item("frazione")
             Else
-                Dim dr As DataRow = Me.aziende_sedi.ndDati.newRow(Me.datiInfo.lstDefault)
+                Dim dr As DataRow = Me.aziende_sedi.ndDati.newRow(s.datiInfo.lstDefault)
                 dr.item("CAP") = drComune(0).item("CAP")
                 dr.item("comune") = drComune(0).item("comune")
                 dr.item("provincia") = drComune(0).item("provincia")

@@ -7,7 +7,7 @@ Imports ns
 
 Imports ns.nsOffice
 Imports System.IO
-Imports Word
+Imports Microsoft.Office.Interop.Word
 
 Public Class frmStampaRegCS
   ''' <summary>

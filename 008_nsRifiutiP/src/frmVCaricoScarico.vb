@@ -36,7 +36,7 @@ Public Class frmVCaricoScarico
         Dim ddt As frmMDdt
         Dim frmVista As frmModelloVista
         Select Case frmSC.ndScelta
-            Case frmScegliCaricoScarico.enScelta.nulla
+            Case frmScegliCaricoScarico.enScelta.annulla
                 Exit Sub
             Case frmScegliCaricoScarico.enScelta.carico
                 PKString.Add("tipoRecord", 0)
@@ -49,8 +49,8 @@ Public Class frmVCaricoScarico
                     Dim frmDDT As New frmScegliRifiutoMateriale
                     frmDDT.ShowDialog()
                     Select Case frmDDT.ndScelta
-                        Case frmScegliRifiutoMateriale.enScelta.nulla : Exit Sub
-                        Case frmScegliRifiutoMateriale.enScelta.ddt
+                        Case frmScegliRifiutoMateriale.enScelta.annulla : Exit Sub
+                        Case frmScegliRifiutoMateriale.enScelta.materialeScarico
                             ' A delivery note goes to table "ddt" with no tipoRecord and no data
                             ' source. The ddt list is refreshed only if the note was saved.
                             ddt = app.frm.fnApriFormMod_Nuovo("ddt", GetType(frmMDdt), PKString, Nothing, Me, True, Nothing)

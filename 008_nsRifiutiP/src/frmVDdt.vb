@@ -12,7 +12,7 @@ Public Class frmVDdt
         frmModType = GetType(frmMDdt)
 
         'query alla quale è legata la griglia
-        dgv.ndDataSource = New clsDataSourceSQL(modAvvio.db, "select * from ddt", 1000)
+        dgv.ndDataSource = New clsDataSourceSQL(nsClient.modAvvio.db, "select * from ddt", 1000)
 
         'nome tabella
         ndNomeTabella = "ddt"

@@ -217,6 +217,7 @@ Public Class clsFunzioniCustom
 		eliminato = 1
 		erroreRecordCollegati = 3
 		erroreQuery = 6
+		eseguita = eliminato
 	End Enum
 
 	Public Enum enTipoRecord

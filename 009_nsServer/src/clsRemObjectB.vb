@@ -1001,6 +1001,17 @@ Public Class clsRemObjectB
         erroreRecordEliminato
         erroreRecordModificato
         erroriQuery
+        ''' <summary>
+        ''' The client's names: the same outcomes, and the client's own check stopping a save.
+        ''' </summary>
+        ok = salvato
+        okWarnings = avvisiNeiCampi
+        errDatiErrati = erroriNeiCampi
+        recordDeleted = erroreRecordEliminato
+        recordModificatoPrimaDiUserCorrente = erroreRecordModificato
+        errGeneric = erroriQuery
+        errGenericoField = nonDefinito
+        erroreValidazione2 = 7
     End Enum
 
     Private Function getMsgDeleteErr(lstDt As Dictionary(Of String, List(Of DataTable))) As String

@@ -4,4 +4,4 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 bash stubs/TdsServer/start.sh
-xvfb-run -a dotnet test nsRifiuti.slnx "$@"
+xvfb-run -a dotnet test nsRifiuti.slnx -m:1 "$@"

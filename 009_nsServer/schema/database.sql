@@ -11,7 +11,7 @@ create database [$(DB)]
 GO
 use [$(DB)]
 GO
--- ids are unique across all tables: fnNewId hands out [ris, ris+range-1] and moves id on
+-- ids are unique across all tables: fnNewId hands out [ris, ris+range-1] and moves id on; _log numbers its entries downwards from -1, apart from them
 create table _id (id bigint not null, idMaxUsable bigint null)
 create table _list (id bigint not null primary key, nameList varchar(50) not null, code int not null, value varchar(255) null)
 create table _users (id bigint not null primary key, userName varchar(50) not null unique, password varbinary(20) null, nomeCompleto varchar(100) null default '',
@@ -19,7 +19,7 @@ create table _users (id bigint not null primary key, userName varchar(50) not nu
 create table _Settings (id bigint not null primary key, id_users bigint null, chiave varchar(255) not null, valore image null)
 create table _doc (id bigint not null primary key, name varchar(255) null, extension varchar(20) null, id_users__create bigint null, id_users__modify bigint null,
     dateCreate datetime null, dateModify datetime null, size bigint null, compress bit null default 0)
-create table _log (id bigint identity(1,1) not null primary key, logEntryType smallint null, [time] datetime null, hostName varchar(100) null, IP varchar(50) null,
+create table _log (id bigint identity(-1,-1) not null primary key, logEntryType smallint null, [time] datetime null, hostName varchar(100) null, IP varchar(50) null,
     source varchar(255) null, operation varchar(255) null, msg varchar(max) null, details varchar(max) null, data varbinary(max) null, durata decimal(18,3) null)
 create table documenti (id bigint not null primary key, id_doc bigint null, tipo varchar(50) null default '', cancel bit null default 0,
     id_formulari bigint null, id_aziende bigint null, id_ddt bigint null)

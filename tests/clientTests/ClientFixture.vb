@@ -1,0 +1,69 @@
+Imports System.IO
+Imports System.Net.Sockets
+Imports Xunit
+
+''' <summary>
+''' The server program started as a user starts it (mono ZENLEVIO.exe in its folder), and the client
+''' framework started in this process behind the launcher check: its types registered, its config
+''' read, connected to the server, and logged in through the login form.
+''' </summary>
+Public Class ClientFixture
+    Implements IDisposable
+
+    Private server As Process
+    Public ReadOnly cartella As String = AppDomain.CurrentDomain.BaseDirectory
+
+    Public Sub New()
+        Dim cartellaServer As String = Path.GetFullPath(Path.Combine(cartella, "..", "..", "..", "..", "..", "005_ZENLEVIO", "src", "bin", "Debug", "net48"))
+        server = Process.Start(New ProcessStartInfo("mono", "ZENLEVIO.exe /service") With {.WorkingDirectory = cartellaServer, .UseShellExecute = False})
+        For i = 1 To 150
+            Try
+                Using c As New TcpClient("127.0.0.1", 8085)
+                End Using
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(200)
+            End Try
+        Next
+        Dim src As String = Path.Combine(cartella, "..", "..", "..", "..", "..", "008_nsRifiutiP", "src")
+        For Each f In {"db.mdb.sql", "Settings.mdb.sql"}
+            If Not File.Exists(Path.Combine(cartella, f)) Then File.Copy(Path.Combine(src, f), Path.Combine(cartella, f))
+        Next
+        File.WriteAllText(Path.Combine(cartella, "_configClient.txt"), "nomeServer = 127.0.0.1" & vbCrLf & "portaServer = 8085" & vbCrLf)
+
+        nsClient.modAvvio.fnRegisterType()
+        nsClient.modAvvio.app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
+        nsClient.modAvvio.app.config.ndLoad(Path.Combine(nsClient.modAvvio.app.path, "_configClient.txt"))
+        nsClient.modAvvio.app.mdb = New ns.nsDB.clsMdbDb(Path.Combine(nsClient.modAvvio.app.path, "db.mdb"), False)
+        nsClient.modAvvio.fnInitializeApplicationConnect()
+    End Sub
+
+    ''' <summary>
+    ''' The client's login: the login form, filled and confirmed as a user does.
+    ''' </summary>
+    Public Function fnLogin(user As String, pwd As String) As Boolean
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If TypeOf f Is nsLogin.frmLogin Then
+                                       t.Stop()
+                                       f.Controls.Find("cmbUtente", True)(0).Text = user
+                                       f.Controls.Find("txtPassword", True)(0).Text = pwd
+                                       DirectCast(f.Controls.Find("OK", True)(0), Button).PerformClick()
+                                       Exit For
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Return nsClient.modAvvio.fnLogin(Nothing)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not server.HasExited Then server.Kill()
+    End Sub
+End Class
+
+<CollectionDefinition("client")>
+Public Class ClientCollection
+    Implements ICollectionFixture(Of ClientFixture)
+End Class

@@ -39,23 +39,36 @@ Public Class ClientFixture
     End Sub
 
     ''' <summary>
-    ''' The client's login: the login form, filled and confirmed as a user does.
+    ''' The client's login: the login form, filled and confirmed as a user does; a message box that
+    ''' follows it (the program's expiry notice) is confirmed too.
     ''' </summary>
-    Public Function fnLogin(user As String, pwd As String) As Boolean
+    Public Function fnLogin(user As String, pwd As String, Optional login As Action = Nothing) As Boolean
+        Dim fatto As Boolean = False
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms
-                                   If TypeOf f Is nsLogin.frmLogin Then
-                                       t.Stop()
+                                   If TypeOf f Is nsLogin.frmLogin AndAlso Not fatto Then
+                                       fatto = True
                                        f.Controls.Find("cmbUtente", True)(0).Text = user
                                        f.Controls.Find("txtPassword", True)(0).Text = pwd
                                        DirectCast(f.Controls.Find("OK", True)(0), Button).PerformClick()
+                                       Exit For
+                                   ElseIf fatto AndAlso f.GetType.Name = "MessageBoxForm" Then
+                                       f.Close()
                                        Exit For
                                    End If
                                Next
                            End Sub
         t.Start()
-        Return nsClient.modAvvio.fnLogin(Nothing)
+        Try
+            If IsNothing(login) Then Return nsClient.modAvvio.fnLogin(Nothing)
+            login()
+            ' the quit that the expiry notice asks for is taken off the queue, so that later dialogs open
+            Application.DoEvents()
+            Return nsClient.modAvvio.app.user.id > 0
+        Finally
+            t.Stop()
+        End Try
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

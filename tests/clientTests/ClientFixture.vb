@@ -14,11 +14,21 @@ Public Class ClientFixture
     Public ReadOnly cartella As String = AppDomain.CurrentDomain.BaseDirectory
 
     Public Sub New()
-        Dim cartellaServer As String = Path.GetFullPath(Path.Combine(cartella, "..", "..", "..", "..", "..", "005_ZENLEVIO", "src", "bin", "Debug", "net48"))
+        ' a copy of the server's folder, on this test project's own port
+        Dim cartellaServer As String = Path.Combine(Path.GetTempPath(), "server" & porta.numero)
+        Dim origine As String = Path.GetFullPath(Path.Combine(cartella, "..", "..", "..", "..", "..", "005_ZENLEVIO", "src", "bin", "Debug", "net48"))
+        For Each f In Directory.GetFiles(origine, "*", SearchOption.AllDirectories)
+            Dim dest As String = Path.Combine(cartellaServer, f.Substring(origine.Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(dest))
+            File.Copy(f, dest, True)
+        Next
+        Directory.CreateDirectory(Path.Combine(cartellaServer, "_clientUpdate", "modelli"))
+        Dim config As String = Path.Combine(cartellaServer, "_configServer.txt")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("8085", porta.numero.ToString))
         server = Process.Start(New ProcessStartInfo("mono", "ZENLEVIO.exe /service") With {.WorkingDirectory = cartellaServer, .UseShellExecute = False})
         For i = 1 To 150
             Try
-                Using c As New TcpClient("127.0.0.1", 8085)
+                Using c As New TcpClient("127.0.0.1", porta.numero)
                 End Using
                 Exit For
             Catch ex As SocketException
@@ -29,7 +39,7 @@ Public Class ClientFixture
         For Each f In {"db.mdb.sql", "Settings.mdb.sql"}
             If Not File.Exists(Path.Combine(cartella, f)) Then File.Copy(Path.Combine(src, f), Path.Combine(cartella, f))
         Next
-        File.WriteAllText(Path.Combine(cartella, "_configClient.txt"), "nomeServer = 127.0.0.1" & vbCrLf & "portaServer = 8085" & vbCrLf)
+        File.WriteAllText(Path.Combine(cartella, "_configClient.txt"), "nomeServer = 127.0.0.1" & vbCrLf & "portaServer = " & porta.numero & vbCrLf)
 
         nsClient.modAvvio.fnRegisterType()
         nsClient.modAvvio.app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()

@@ -92,7 +92,7 @@ Public Class frmModelloAvvio
 
 		ris = checkDB.fnCheckValue()
 		risStr = ris.ToString()
-		If risStr = "" Then
+		If risStr = "OK" Then
 			Dim msg As New frmMessageBox("Tutto OK", enMsgType.informazione, enMsgButton.Ok)
 			msg.ShowDialog()
 		Else

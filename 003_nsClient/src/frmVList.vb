@@ -1,5 +1,5 @@
 ''' <summary>
-''' The Prg menu's Liste: the rows of _list, the lists the forms read, on the users' list layout.
+''' The Prg menu's Liste: the rows of _list, the lists the forms read, on the users' list layout; a row is edited in frmMList.
 ''' </summary>
 Public Class frmVList
     Inherits frmVUsers
@@ -9,6 +9,7 @@ Public Class frmVList
         Me.dgv.ndDataSource = New nsControls.clsDataSourceSQL(modAvvio.db, "select * from _list", -1)
         Me.ndNomeTabella = "_list"
         Me.Text = "Liste"
+        frmModType = GetType(frmMList)
 
         fnInitializeControls(Me.dgv, Me.pnl, Me.mnu)
 

@@ -86,6 +86,7 @@ Public Module modAvvio
 		' -- apro connessione remota e ricevo connection string del serverSql
 		infoConnRis = RO.fnConnetti
 		app.user = _Modulo.ui.Resolve(Of clsUserInfo)()
+		_Modulo.ui.RegisterInstance(Of nsControls.clsUserInfo)(app.user)
 		app.user.fnInitialize(-1, "", infoConnRis.ticket, infoConnRis.lstLogin)
 		pwd = _byteArray.ndToStr(_byteArray.ndDecrypt(infoConnRis.infoDb.pwdCrypt))
 

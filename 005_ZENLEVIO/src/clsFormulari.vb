@@ -46,6 +46,7 @@ Public Class clsFormulari
       ris.lstDefault.Add("descrizioneCer", dRowLast("descrizioneCer"))
     End If
     ris.lstCampiObbligatori.Add("dataRegistrazione")
+    ris.lstDefault.Add("scaricatoCompletamente", False)
 
     ' A tipoRecord other than 0, 1 or 2 gets only the dataRegistrazione requirement.
     Select Case tipoRecord
@@ -86,7 +87,7 @@ Public Class clsFormulari
   End Sub
 
   Public Sub salva(ByVal par As clsSalvaPar, ByVal ris As clsSalvaRis, ByVal dati As ns.nsDB.clsDati) Implements iOpCustomTabUno.salva
-    Dim codice As String = config("codiceCliente")
+    Dim codice As String = If(config.ndContainsKey("codiceCliente"), config("codiceCliente"), "")
     ' An error here goes on dataRegistrazione but does not stop the checks below.
     Dim ris2 = ndGetScadenza(codice)
     If ris2.errore <> "" Then

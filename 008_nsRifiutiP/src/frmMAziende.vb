@@ -41,12 +41,12 @@ Public Class frmMAziende
             ' Row indexes at or past the filtered record count mean the click was on the empty
             ' new-row line, so a new record is built instead of overwriting one.
             If e.rowIndex < Me.aziende_sedi.ndDati.lstRecordF(False).Count Then
-                Me.aziende_sedi.ndDati.record(e.rowIndex).item("CAP") = drComune(0).item("CAP")
-                Me.aziende_sedi.ndDati.record(e.rowIndex).item("comune") = drComune(0).item("comune")
-                Me.aziende_sedi.ndDati.record(e.rowIndex).item("provincia") = drComune(0).item("provincia")
-                Me.aziende_sedi.ndDati.record(e.rowIndex).item("istatComune") = drComune(0).item("istatComune")
-                Me.aziende_sedi.ndDati.record(e.rowIndex).item("istatProvincia") = drComune(0).item("istatProvincia")
-                Me.aziende_sedi.ndDati.record(e.rowIndex).item("indirizzo") = drComune(0).item("frazione")
+                Me.aziende_sedi.ndDati.lstRecordF(False)(e.rowIndex).item("CAP") = drComune(0).item("CAP")
+                Me.aziende_sedi.ndDati.lstRecordF(False)(e.rowIndex).item("comune") = drComune(0).item("comune")
+                Me.aziende_sedi.ndDati.lstRecordF(False)(e.rowIndex).item("provincia") = drComune(0).item("provincia")
+                Me.aziende_sedi.ndDati.lstRecordF(False)(e.rowIndex).item("istatComune") = drComune(0).item("istatComune")
+                Me.aziende_sedi.ndDati.lstRecordF(False)(e.rowIndex).item("istatProvincia") = drComune(0).item("istatProvincia")
+                Me.aziende_sedi.ndDati.lstRecordF(False)(e.rowIndex).item("indirizzo") = drComune(0).item("frazione")
             Else
                 Dim dr As DataRow = Me.aziende_sedi.ndDati.newRow(s.datiInfo.lstDefault)
                 dr.item("CAP") = drComune(0).item("CAP")

@@ -190,9 +190,10 @@ Public Class frmStampaRegCS
         sql = "select F.id,F.nRegistrazione,F.dataRegistrazione,F.cer,F.scaricatoCompletamente," &
                            "F.quantitaKg as totCarico,sum(case when F2.quantitaKgVerificato is not null then F2.quantitaKgVerificato else F2.quantitaKg end) as totScarico,count(F2.id) as nRighe " &
                            "from formulari F left join formulari_scarichi FCtemp on FCtemp.id_Padre=F.id " &
-                           "left join formulari F2 on F2.id=FCtemp.id_formulari__S where F.scaricatoCompletamente=0 and (F.tipoRecord = 0 Or F.tipoRecord = 1) and (F.dataRegistrazione<@dataA or (F.dataRegistrazione=@dataA and F.nRegistrazione<=@a)) " &
+                           "left join formulari F2 on F2.id=FCtemp.id_formulari__S where F.scaricatoCompletamente=0 and F.nRegistrazione is not null and (F.tipoRecord = 0 Or F.tipoRecord = 1) and (F.dataRegistrazione<@dataA or (F.dataRegistrazione=@dataA and F.nRegistrazione<=@a)) " &
                            "group by F.id,F.nRegistrazione,F.dataRegistrazione,F.cer,F.scaricatoCompletamente,F.quantitaKg order by nRegistrazione"
         'qui seleziono solo i carichi che devono ancora essere scaricati completamente.
+        ' Only numbered carichi: an open carico dated after 'fino al' has no number yet and waits for a later print.
         cm = New SqlCommand(sql, cn, t)
         cm.Parameters.Add("@a", SqlDbType.Int).Value = .a
         cm.Parameters.Add("@dataA", SqlDbType.DateTime).Value = a
@@ -308,6 +309,12 @@ Public Class frmStampaRegCS
     cm.Parameters.Add("@daData", SqlDbType.DateTime).Value = New Date(par.anno, 1, 1)
     cm.Parameters.Add("@aData", SqlDbType.DateTime).Value = New Date(par.anno, 12, 31)
     Dim dt As DataTable = db.fnExeDT(cm)
+    ' Text fields never filled (codAttivitaDest of a carico, the intermediary) are NULL; they print as empty.
+    For Each r As DataRow In dt.Rows
+      For Each col As DataColumn In dt.Columns
+        If col.DataType Is GetType(String) AndAlso IsDBNull(r(col)) Then r(col) = ""
+      Next
+    Next
     If dt.Rows.Count = 0 Then
       MsgBox("Nessuna operazione da stampare con i criteri specificati.", MsgBoxStyle.Information, "Attenzione")
       Return False

@@ -39,10 +39,10 @@ Public Class frmVCaricoScarico
             Case frmScegliCaricoScarico.enScelta.annulla
                 Exit Sub
             Case frmScegliCaricoScarico.enScelta.carico
-                PKString.Add("tipoRecord", 0)
+                PKString.Add("tipoRecord", 1)
                 app.frm.fnApriFormMod_Nuovo(ndNomeTabella, GetType(frmMCarico), PKString, dgv.ndDataSource, Me, False, Nothing)
             Case frmScegliCaricoScarico.enScelta.giacenza
-                PKString.Add("tipoRecord", 1)
+                PKString.Add("tipoRecord", 0)
                 app.frm.fnApriFormMod_Nuovo(ndNomeTabella, GetType(frmMCarico), PKString, dgv.ndDataSource, Me, False, Nothing)
             Case frmScegliCaricoScarico.enScelta.scarico
                 If app.ndDdt = True Then

@@ -63,7 +63,7 @@ Public Class clsSourceControlListSql
     End Function
 End Class
 
-''' <summary>Elenco letto dal database locale (mdb) del client.</summary>
+''' <summary>Elenco letto dal database locale (mdb) del client; un controllo (setList) ne salva il valore mostrato, non l'id.</summary>
 Public Class clsSourceControlListMdb_OnlyValue
     Inherits clsSourceControlList
 

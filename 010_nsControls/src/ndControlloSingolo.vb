@@ -238,7 +238,7 @@ Public MustInherit Class ndControlloSingolo
         Me.lista = lista
         Me.colDisplay = colDisplay
         Me.filtroLista = filtro
-        Me.colValue = If(TryCast(colValue, String), "id")
+        Me.colValue = If(TryCast(colValue, String), If(TypeOf lista Is clsSourceControlListMdb_OnlyValue, colDisplay, "id"))
         Me.orderByLista = orderBy
     End Sub
 

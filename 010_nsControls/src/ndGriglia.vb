@@ -101,6 +101,8 @@ Public Class clsGriglia
                     col.DefaultCellStyle.FormatProvider = cultura
                 End If
             Next
+            ' Mono sizes the columns on their headers alone when the rows come: sized again on the rows
+            dgv.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
         End If
         If idSel <> -1 Then fnSelezionaId(idSel)
         RaiseEvent evDataChanged(Me, EventArgs.Empty)

@@ -194,6 +194,18 @@ Public Class ndGrigliaMolti
         Next
     End Sub
 
+    ''' <summary>Mono's Delete key removes the rows without UserDeletingRow: the records no longer shown are deleted then.</summary>
+    Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+        Dim ris As Boolean = MyBase.ProcessDataGridViewKey(e)
+        If e.KeyCode = Keys.Delete AndAlso _aggAutomatico AndAlso Not _readOnly AndAlso _figli IsNot Nothing Then
+            Dim mostrate = Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Tag).ToList
+            For Each dr As DataRow In _figli.lstRecordF(False)
+                If Not mostrate.Contains(dr) Then _figli.deleteRow(_figli.lstRecord.IndexOf(dr))
+            Next
+        End If
+        Return ris
+    End Function
+
     Private Sub Me_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles Me.CellContentClick
         If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse _readOnly Then Exit Sub
         If Columns(e.ColumnIndex).Name.EndsWith(suffissoSfoglia) Then

@@ -153,7 +153,9 @@ Public Class ServerTests
         f("cer") = "150101"
         f("quantitaKg") = 100
         modAvvio.config.ndLstItem.Remove("codiceCliente")
-        Assert.ThrowsAny(Of Exception)(Sub() s.fnSave(f, lstPar))
+        Dim ris = s.fnSave(f, lstPar)
+        Assert.Equal(clsRemObjectB.enEsitoSalvataggio.erroriNeiCampi, ris.esitoSalvataggio)
+        Assert.Contains("codice cliente", ris.lstCampiErrori.ndToString("", "", vbNewLine))
         modAvvio.config("codiceCliente") = "demoND184362012"
         Try
             Assert.Equal(clsRemObjectB.enEsitoSalvataggio.salvato, s.fnSave(f, lstPar).esitoSalvataggio)

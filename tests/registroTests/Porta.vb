@@ -1,0 +1,6 @@
+''' <summary>
+''' The port of the server that this test project starts (each project its own).
+''' </summary>
+Public Module porta
+    Public Const numero As Integer = 18082
+End Module

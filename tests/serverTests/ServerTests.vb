@@ -155,7 +155,7 @@ Public Class ServerTests
         modAvvio.config.ndLstItem.Remove("codiceCliente")
         Dim ris = s.fnSave(f, lstPar)
         Assert.Equal(clsRemObjectB.enEsitoSalvataggio.erroriNeiCampi, ris.esitoSalvataggio)
-        Assert.Contains("codice cliente", ris.lstCampiErrori.ndToString("", "", vbNewLine))
+        Assert.Contains(ris.lstCampiErrori.Cast(Of ns.nsDB.clsCampoErrore)(), Function(e) e.descr.Contains("codice cliente"))
         modAvvio.config("codiceCliente") = "demoND184362012"
         Try
             Assert.Equal(clsRemObjectB.enEsitoSalvataggio.salvato, s.fnSave(f, lstPar).esitoSalvataggio)

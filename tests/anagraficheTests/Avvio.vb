@@ -6,17 +6,9 @@ Imports Xunit
 ''' menu items of frmAvvio, open forms, and modal dialogs handled from a timer.
 ''' </summary>
 Public Module avvio
-    Public Function fnPasso(f As Object, nome As String) As Object
-        Return f.GetType.GetMethod(nome, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
-    End Function
-
     Public Function fnVoce(f As Object, nome As String) As ToolStripItem
         Return f.GetType.GetProperty(nome, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f)
     End Function
-
-    Public Sub fnLog(testo As String)
-        IO.File.AppendAllText("/tmp/anagrafiche.log", Now.ToString("HH:mm:ss ") & testo & vbLf)
-    End Sub
 
     Private sentinella As Timer
     ''' <summary>The text of every message box shown, in order.</summary>
@@ -30,7 +22,6 @@ Public Module avvio
                                         For Each f As Form In Application.OpenForms
                                             If fnIsMsg(f) Then
                                                 messaggi.Add(fnTesto(f))
-                                                fnLog("message: " & fnTesto(f))
                                                 f.Close()
                                                 Exit For
                                             End If
@@ -49,21 +40,7 @@ Public Module avvio
 
     Public Function fnAvvia(c As ClientFixture, user As String, pwd As String) As nsRifiutiP.frmAvvio
         fnSentinella()
-        Dim f As New nsRifiutiP.frmAvvio
-        fnPasso(f, "fnRegisterType")
-        ' fnInitializeApplicationReadConfig, behind its launcher check
-        Dim app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
-        nsClient.modAvvio.app = app
-        app.config.ndLoad(IO.Path.Combine(app.path, "_configClient.txt"))
-        app.mdb = New ns.nsDB.clsMdbDb(IO.Path.Combine(app.path, "db.mdb"), False)
-        GetType(nsRifiutiP.frmAvvio).Assembly.GetType("nsRifiutiP.modAvvio").GetField("app").SetValue(Nothing, app)
-        fnPasso(f, "fnInitializeApplicationConnect")
-        Assert.True(c.fnLogin(user, pwd, Sub() fnPasso(f, "fnLogin")))
-        ' shown as the MDI window of the forms opened from it; its load arms the start timer, whose steps were run above
-        f.Show()
-        DirectCast(f.GetType.GetProperty("tmrAvvio", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), Timer).Enabled = False
-        Application.DoEvents()
-        Return f
+        Return c.fnAvvia(user, pwd, True)
     End Function
 
     ''' <summary>The open form of that type (the last opened).</summary>
@@ -191,7 +168,6 @@ Public Class clsDialoghi
                                Next
                                If passi.Count > 0 AndAlso cima IsNot Nothing AndAlso passi.Peek.tipo.IsInstanceOfType(cima) AndAlso Not inCorso.Contains(cima) Then
                                    Dim p = passi.Dequeue()
-                                   fnLog("step on " & cima.GetType.Name)
                                    t.Stop()
                                    fnNuovoTimer()
                                    inCorso.Add(cima)

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Net.Sockets
 Imports Xunit
 
@@ -47,6 +48,38 @@ Public Class ClientFixture
         nsClient.modAvvio.app.mdb = New ns.nsDB.clsMdbDb(Path.Combine(nsClient.modAvvio.app.path, "db.mdb"), False)
         nsClient.modAvvio.fnInitializeApplicationConnect()
     End Sub
+
+    ''' <summary>
+    ''' frmAvvio's start steps, begun behind the launcher check (the config read as fnInitializeApplicationReadConfig
+    ''' does after it), and the real login. Shown: the main window as the user sees it, with what its start timer does
+    ''' after the login (the Prg menu for prg); the timer itself, whose steps ran here, does not run again.
+    ''' </summary>
+    Public Function fnAvvia(user As String, pwd As String, Optional mostra As Boolean = False) As nsRifiutiP.frmAvvio
+        Dim f As New nsRifiutiP.frmAvvio
+        fnPasso(f, "fnRegisterType")
+        Dim app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
+        nsClient.modAvvio.app = app
+        app.config.ndLoad(Path.Combine(app.path, "_configClient.txt"))
+        app.mdb = New ns.nsDB.clsMdbDb(Path.Combine(app.path, "db.mdb"), False)
+        GetType(nsRifiutiP.frmAvvio).Assembly.GetType("nsRifiutiP.modAvvio").GetField("app").SetValue(Nothing, app)
+        fnPasso(f, "fnInitializeApplicationConnect")
+        Assert.True(fnLogin(user, pwd, Sub() fnPasso(f, "fnLogin")))
+        If mostra Then
+            f.Show()
+            DirectCast(fnMembro(f, "tmrAvvio"), Timer).Enabled = False
+            If app.user.isPrg Then DirectCast(fnMembro(f, "mnuPrg"), MenuStrip).Visible = True
+            Application.DoEvents()
+        End If
+        Return f
+    End Function
+
+    Private Shared Function fnPasso(f As Object, nome As String) As Object
+        Return GetType(nsClient.frmModelloAvvio).GetMethod(nome, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+    End Function
+
+    Private Shared Function fnMembro(f As Object, nome As String) As Object
+        Return GetType(nsClient.frmModelloAvvio).GetProperty(nome, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f)
+    End Function
 
     ''' <summary>
     ''' The client's login: the login form, filled and confirmed as a user does; a message box that

@@ -12,31 +12,13 @@ Public Class ClientProgramTests
         Me.c = c
     End Sub
 
-    Private Shared Function fnPasso(f As Object, nome As String) As Object
-        Return f.GetType.GetMethod(nome, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
-    End Function
-
     Private Shared Function fnVoce(f As Object, nome As String) As ToolStripItem
         Return f.GetType.GetProperty(nome, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f)
     End Function
 
-    Private Function fnAvvia(user As String, pwd As String) As nsRifiutiP.frmAvvio
-        Dim f As New nsRifiutiP.frmAvvio
-        fnPasso(f, "fnRegisterType")
-        ' fnInitializeApplicationReadConfig, behind its launcher check
-        Dim app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
-        nsClient.modAvvio.app = app
-        app.config.ndLoad(IO.Path.Combine(app.path, "_configClient.txt"))
-        app.mdb = New ns.nsDB.clsMdbDb(IO.Path.Combine(app.path, "db.mdb"), False)
-        GetType(nsRifiutiP.frmAvvio).Assembly.GetType("nsRifiutiP.modAvvio").GetField("app").SetValue(Nothing, app)
-        fnPasso(f, "fnInitializeApplicationConnect")
-        Assert.True(c.fnLogin(user, pwd, Sub() fnPasso(f, "fnLogin")))
-        Return f
-    End Function
-
     <Fact>
     Public Sub Start_AdministratorSeesAmministrazione_NormalUserDoesNot_DdtAsTheServerSays()
-        Dim f = fnAvvia("Amministratore", "admin")
+        Dim f = c.fnAvvia("Amministratore", "admin")
         Assert.True(fnVoce(f, "mnuAmministrazione").Available)
         Assert.True(fnVoce(f, "btnDdt").Available)
 
@@ -48,7 +30,7 @@ Public Class ClientProgramTests
         Dim ris = nsClient.modAvvio.RO.fnSaveRecord(u, u, Nothing)
         Assert.Equal(nsServer.clsRemObjectB.enEsitoSalvataggio.salvato, ris.esitoSalvataggio)
 
-        Dim g = fnAvvia(CStr(u("userName")), "rossi")
+        Dim g = c.fnAvvia(CStr(u("userName")), "rossi")
         Assert.False(fnVoce(g, "mnuAmministrazione").Available)
         Assert.True(fnVoce(g, "btnDdt").Available)
     End Sub

@@ -8,26 +8,9 @@ Imports Xunit
 Public Module Avvio
     Private Const tutti As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
-    Private Function fnPasso(f As Object, nome As String) As Object
-        Return f.GetType.GetMethod(nome, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
-    End Function
-
     ''' <summary>frmAvvio's start steps, behind the launcher check, and the real login.</summary>
     Public Function fnAvvia(c As ClientFixture, user As String, pwd As String) As nsRifiutiP.frmAvvio
-        Dim f As New nsRifiutiP.frmAvvio
-        fnPasso(f, "fnRegisterType")
-        Dim app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
-        nsClient.modAvvio.app = app
-        app.config.ndLoad(IO.Path.Combine(app.path, "_configClient.txt"))
-        app.mdb = New ns.nsDB.clsMdbDb(IO.Path.Combine(app.path, "db.mdb"), False)
-        GetType(nsRifiutiP.frmAvvio).Assembly.GetType("nsRifiutiP.modAvvio").GetField("app").SetValue(Nothing, app)
-        fnPasso(f, "fnInitializeApplicationConnect")
-        Assert.True(c.fnLogin(user, pwd, Sub() fnPasso(f, "fnLogin")))
-        ' the main window shown as the user sees it; its start timer (the steps above) not run again
-        f.Show()
-        DirectCast(fnCampo(f, "tmrAvvio"), Timer).Enabled = False
-        Application.DoEvents()
-        Return f
+        Return c.fnAvvia(user, pwd, True)
     End Function
 
     ''' <summary>A field (control, menu item) of a form, by name.</summary>

@@ -7,10 +7,6 @@ Imports Xunit
 ''' handled from a timer.
 ''' </summary>
 Public Module avvio
-    Private Function fnPasso(f As Object, nome As String) As Object
-        Return GetType(nsClient.frmModelloAvvio).GetMethod(nome, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
-    End Function
-
     ''' <summary>A member of a form that the form keeps to itself (its controls, menu items, timers).</summary>
     Public Function fnMembro(f As Object, nome As String) As Object
         Dim t As Type = f.GetType
@@ -23,22 +19,7 @@ Public Module avvio
     End Function
 
     Public Function fnAvvia(c As ClientFixture, user As String, pwd As String) As nsRifiutiP.frmAvvio
-        Dim f As New nsRifiutiP.frmAvvio
-        fnPasso(f, "fnRegisterType")
-        ' fnInitializeApplicationReadConfig, behind its launcher check
-        Dim app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
-        nsClient.modAvvio.app = app
-        app.config.ndLoad(IO.Path.Combine(app.path, "_configClient.txt"))
-        app.mdb = New ns.nsDB.clsMdbDb(IO.Path.Combine(app.path, "db.mdb"), False)
-        GetType(nsRifiutiP.frmAvvio).Assembly.GetType("nsRifiutiP.modAvvio").GetField("app").SetValue(Nothing, app)
-        fnPasso(f, "fnInitializeApplicationConnect")
-        Assert.True(c.fnLogin(user, pwd, Sub() fnPasso(f, "fnLogin")))
-        ' shown without its start timer, whose steps ran above; its last step shows the Prg menu to prg
-        f.Show()
-        DirectCast(fnMembro(f, "tmrAvvio"), Timer).Enabled = False
-        If app.user.isPrg Then DirectCast(fnMembro(f, "mnuPrg"), MenuStrip).Visible = True
-        Application.DoEvents()
-        Return f
+        Return c.fnAvvia(user, pwd, True)
     End Function
 
     Public Sub fnClick(f As Object, voce As String)

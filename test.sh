@@ -3,5 +3,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# no MSBuild node left from another build: the test hosts must be started from the one under Xvfb (its DISPLAY)
+export MSBUILDDISABLENODEREUSE=1
 bash stubs/TdsServer/start.sh
 xvfb-run -a dotnet test nsRifiuti.slnx -m:1 "$@"

@@ -20,7 +20,7 @@ if ! psql -h "$D" -p 5433 -U postgres -tAc "select 1 from pg_roles where rolname
   psql -h "$D" -p 5433 -U postgres -q -v ON_ERROR_STOP=1 -f stubs/TdsServer/compat.sql
   psql -h "$D" -p 5433 -U postgres -q -c "create role rifiuti login password 'rifiuti'; grant create on database postgres to rifiuti"
 fi
-dotnet build -v q -nologo stubs/TdsServer/TdsServer.vbproj > /dev/null
+dotnet build -v q -nologo -nr:false stubs/TdsServer/TdsServer.vbproj > /dev/null
 if ! (exec 3<>/dev/tcp/127.0.0.1/1433) 2> /dev/null; then
   nohup dotnet stubs/TdsServer/bin/Debug/net10.0/TdsServer.dll 1433 "$PG" > "$D/tds.log" 2>&1 &
   for i in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/1433) 2> /dev/null && break; sleep 0.2; done

@@ -48,7 +48,6 @@ Public Module ndEnum
         modified
         added
         deleted
-        uguali
     End Enum
 
     ''' <summary>

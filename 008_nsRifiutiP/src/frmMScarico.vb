@@ -151,9 +151,9 @@ Partial Public Class frmMScarico
 
             ' The left join keeps registered loads that have no linked unloads yet. For those,
             ' totScarico comes back null and is counted as 0, so the full load quantity stays in
-            ' stock. A verified weight, when present, takes the place of the declared one. Loads
+            ' stock. totScarico is what the links took from this load. Loads
             ' already marked as fully unloaded are skipped.
-            Dim sql As String = "select F.id,F.nRegistrazione,F.dataRegistrazione,F.cer,F.scaricatoCompletamente,F.quantitaKg as totCarico,sum(case when F2.quantitaKgVerificato is not null then F2.quantitaKgVerificato else F2.quantitaKg end) as totScarico,count(F2.id) as nRighe " & _
+            Dim sql As String = "select F.id,F.nRegistrazione,F.dataRegistrazione,F.cer,F.scaricatoCompletamente,F.quantitaKg as totCarico,sum(FCtemp.quantitaKg__S) as totScarico,count(F2.id) as nRighe " & _
                                 "from formulari F " & _
                                 "left join formulari_scarichi FCtemp on FCtemp.id_Padre=F.id " & _
                                 "left join formulari F2 on F2.id=FCtemp.id_formulari__S " & _

@@ -188,7 +188,7 @@ Public Class frmStampaRegCS
         Dim dtSchedati2 As DataTable = db.fnExeDT(cm)
         'prendo tutti i carichi con i Kg coperti
         sql = "select F.id,F.nRegistrazione,F.dataRegistrazione,F.cer,F.scaricatoCompletamente," &
-                           "F.quantitaKg as totCarico,sum(case when F2.quantitaKgVerificato is not null then F2.quantitaKgVerificato else F2.quantitaKg end) as totScarico,count(F2.id) as nRighe " &
+                           "F.quantitaKg as totCarico,sum(FCtemp.quantitaKg__S) as totScarico,count(F2.id) as nRighe " &
                            "from formulari F left join formulari_scarichi FCtemp on FCtemp.id_Padre=F.id " &
                            "left join formulari F2 on F2.id=FCtemp.id_formulari__S where F.scaricatoCompletamente=0 and F.nRegistrazione is not null and (F.tipoRecord = 0 Or F.tipoRecord = 1) and (F.dataRegistrazione<@dataA or (F.dataRegistrazione=@dataA and F.nRegistrazione<=@a)) " &
                            "group by F.id,F.nRegistrazione,F.dataRegistrazione,F.cer,F.scaricatoCompletamente,F.quantitaKg order by nRegistrazione"

@@ -87,7 +87,7 @@ Module modMUD
     End Function
     Private Function ndAziendaDes(dr As DataRow) As String
         Dim rtn As String = ""
-        rtn = dr("desRagioneSociale")
+        rtn = nvl(dr("desRagioneSociale"), "")
         rtn &= " CF: " & dr("desCodiceFiscale")
         rtn &= " Indirizzo: " & dr("desIndirizzo") & " " & dr("desNCivico")
         rtn &= " CAP: " & dr("desCAP")
@@ -97,7 +97,7 @@ Module modMUD
     End Function
     Private Function ndAziendaTra(dr As DataRow) As String
         Dim rtn As String = ""
-        rtn = dr("traRagioneSociale")
+        rtn = nvl(dr("traRagioneSociale"), "")
         rtn &= " CF: " & dr("traCodiceFiscale")
         rtn &= " Indirizzo: " & dr("traIndirizzo") & " " & dr("traNCivico")
         rtn &= " CAP: " & dr("traCAP")

@@ -304,7 +304,7 @@ Public Module modAvvio
         lstCheckDiff = ndIO.ndCheckDiff(lstModelliSrc, lstModelli)
 
         For Each chkDiffRis As _clsAppoggio.clsCheckDiffRis In lstCheckDiff
-            If chkDiffRis.ndDiff = ndEnum.enCheckDiff.uguali Then Continue For
+            If chkDiffRis.ndDiff = ndEnum.enCheckDiff.deleted Then Continue For
             Dim contenutoFile As Byte() = ndIO.ndReadFile(Path.Combine(cartellaModelli, chkDiffRis.ndFile.nome))
             Dim pathFileDest As String = Path.Combine(cartellaDest, chkDiffRis.ndFile.nome)
             ndIO.ndWriteFile(pathFileDest, contenutoFile, True)

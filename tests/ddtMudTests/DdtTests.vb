@@ -72,9 +72,10 @@ Public Class DdtTests
 
     ''' <summary>
     ''' The DDT list opened from the main window's button, Nuovo, and the form filled as the user fills
-    ''' it: destinatario and its site, vettore through the pickers, the lists, the articoli typed in.
+    ''' it: destinatario and its site, vettore through the pickers, the lists, the articoli typed in; luogo di
+    ''' compilazione, targa and note only when facoltativi.
     ''' </summary>
-    Private Function fnNuovoDdt(f As Form, protocollo As Integer, data As String, idDes As Long, idVet As Long, articoli As String()()) As Form
+    Private Function fnNuovoDdt(f As Form, protocollo As Integer, data As String, idDes As Long, idVet As Long, articoli As String()(), Optional facoltativi As Boolean = True) As Form
         Avvio.fnSenzaDialoghi(Sub() Avvio.fnClick(f, "btnDdt"))
         Dim v = Avvio.fnForm("frmVDdt")
         Avvio.fnSenzaDialoghi(Sub() Avvio.fnClick(Avvio.fnCampo(v, "mnu"), "btnNuovo"))
@@ -103,12 +104,12 @@ Public Class DdtTests
                                     Avvio.fnInatteso(d)
                                 End If
                             End Sub)
-        fnTesto(m, "luogoCompilazione", "Padova")
+        If facoltativi Then fnTesto(m, "luogoCompilazione", "Padova")
         fnTesto(m, "dataCompilazione", data)
-        fnTesto(m, "mezzoTarga", "AB123CD")
+        If facoltativi Then fnTesto(m, "mezzoTarga", "AB123CD")
         fnScelta(m, "ls_trasportoACuraDi", "vettore")
         fnScelta(m, "ls_causaleTrasporto", "vendita")
-        fnTesto(m, "note", "consegna al mattino")
+        If facoltativi Then fnTesto(m, "note", "consegna al mattino")
         For Each a In articoli
             fnArticolo(m, a(0), a(1), a(2))
         Next
@@ -259,13 +260,14 @@ Public Class DdtTests
     End Sub
 
     <Fact>
-    Public Sub Ddt_Stampa_ThePrintedDdtHoldsTheDestinatarioAndTheArticoli()
+    Public Sub Ddt_Stampa_WithTheOptionalTextsLeftEmpty_ThePrintedDdtHoldsTheDestinatarioAndTheArticoli()
         Dim f = Avvio.fnAvvia(c, "Amministratore", "admin")
         Dim n = caso.Next(100000, 900000)
         Dim idDes = fnAzienda("Cliente Stampa " & n, "01234567890", False, "Via Roma", "Padova")
         Dim idVet = fnAzienda("Vettore Stampa " & n, "09876543210", True, "Via Po", "Vicenza")
-        Assert.Equal("", fnSalva(fnNuovoDdt(f, n, "15/03/2024", idDes, idVet, dueArticoli)))
+        Assert.Equal("", fnSalva(fnNuovoDdt(f, n, "15/03/2024", idDes, idVet, dueArticoli, facoltativi:=False)))
         Dim id = CLng(db.fnExeScalar("select id from ddt where protocollo = " & n))
+        Assert.True(IsDBNull(db.fnExeScalar("select mezzoTarga from ddt where id = " & id)))
 
         Dim cartella = IO.Path.Combine(IO.Path.GetTempPath(), "stampeDdt" & n)
         Environment.SetEnvironmentVariable("OFFICE_STAMPE", cartella)
@@ -288,6 +290,8 @@ Public Class DdtTests
         ' the quantities as the program writes them (the number format of the machine)
         Assert.Contains("$beni$" & vbLf & "bancali" & vbTab & "pz" & vbTab & "12" & a & "cartone" & vbTab & "kg" & vbTab & 250.5D.ToString("#,0.####") & vbLf, testo)
         Assert.Contains("$data$" & vbLf & "15/03/2024" & vbLf, testo)
+        Assert.Contains("$compilazione$" & vbLf & "15/03/2024" & vbLf, testo)
+        Assert.Contains("$mezzoTarga$" & vbLf & "#end", testo)
         Assert.Contains("$trasVet$" & vbLf & "X" & vbLf, testo)
         Assert.Contains("$vet$" & vbLf & "Vettore Stampa " & n & a, testo)
     End Sub

@@ -109,7 +109,7 @@ Public Class MudTests
     End Function
 
     <Fact>
-    Public Sub Mud_SumsPerCerAndPerDestinatarioInTheWorkbook()
+    Public Sub Mud_SumsPerCerAndPerDestinatarioInTheWorkbook_AlsoForAScaricoWithoutTrasportatore()
         Dim f = Avvio.fnAvvia(c, "Amministratore", "admin")
         Dim n = caso.Next(100000, 900000)
         Dim cer1 = "8" & n, cer2 = "9" & n
@@ -120,6 +120,8 @@ Public Class MudTests
         ' weighed again at the destination: the verified weight counts
         fnFormulario(2, New Date(anno, 12, 31), cer1, 30, 25D, 11, des1, 21, tra)
         fnFormulario(2, New Date(anno, 3, 3), cer2, 200, Nothing, 12, des2, 21, tra)
+        ' a scarico saved with no trasportatore
+        db.fnExeNonQuery("update formulari set id_Aziende__Tra = null, traRagioneSociale = null, traComune = null where cer = '" & cer2 & "'")
         ' not counted: another year, and a carico
         fnFormulario(2, New Date(anno + 1, 1, 1), cer1, 1000, Nothing, 11, des1, 21, tra)
         fnFormulario(1, New Date(anno, 5, 5), cer1, 1000, Nothing, 11, des1, 21, tra)

@@ -103,6 +103,36 @@ Public Class RegistroTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A scarico split across two carichi charges each what its link took: the stock shown for the next scarico is the
+    ''' second carico's remainder, and the next print covers that scarico with it.
+    ''' </summary>
+    <Fact>
+    Public Sub NuoveOperazioni_AScaricoSplitAcrossTwoCarichi_TheNextScaricoDrawsOnTheRemainder()
+        Dim cer = fnCer()
+        Try
+            fnUltimoNumero()
+            fnCarico(c, cer, "200")
+            Dim b = fnCarico(c, cer, "500")
+            Dim s = fnScarico(c, cer, "600")
+            fnStampaRegistro()
+            Assert.Empty(messaggi)
+            Assert.Equal(400D, CDec(db.fnExeScalar("select quantitaKg__S from formulari_scarichi where id_Padre = " & b & " and id_formulari__S = " & s)))
+
+            Dim m = fnNuovoScarico(c, cer, "50")
+            Assert.Equal((50).ToString("#,0.####") & " Kg", fnCtl(Of Label)(m, "lblGiacenza").Text)
+            fnSalva(m)
+            Assert.Empty(messaggi)
+            fnStampaRegistro()
+            Assert.Empty(messaggi)
+            Dim link = db.fnExeDR("select * from formulari_scarichi where id_formulari__S = " & m.s.dati.id)
+            Assert.Equal(b, CLng(link("id_Padre")))
+            Assert.Equal(50D, CDec(link("quantitaKg__S")))
+        Finally
+            fnPulisci(cer)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub NuoveOperazioni_ScaricoBeyondTheCarichi_RolledBackWithNoNumber()
         Dim cer = fnCer()

@@ -10,11 +10,19 @@ Imports Xunit
 Public Class ServerFixture
     Public RO As clsRemObject
     Public ticket As clsTicket
+    Public modelliSrc, modelli As String
 
     Public Sub New()
         Dim cartella As String = Path.GetDirectoryName(GetType(clsRemObject).Assembly.Location)
-        Directory.CreateDirectory(Path.Combine(cartella, "_clientUpdate", "modelliSrc"))
-        Directory.CreateDirectory(Path.Combine(cartella, "_clientUpdate", "modelli"))
+        modelliSrc = Directory.CreateDirectory(Path.Combine(cartella, "_clientUpdate", "modelliSrc")).FullName
+        modelli = Directory.CreateDirectory(Path.Combine(cartella, "_clientUpdate", "modelli")).FullName
+        ' for the start's sync of modelli: a file only in modelli, a new one and a changed one in modelliSrc
+        File.WriteAllText(Path.Combine(modelli, "soloModelli.txt"), "solo qui")
+        File.WriteAllText(Path.Combine(modelli, "cambiato.txt"), "prima")
+        File.WriteAllText(Path.Combine(modelliSrc, "cambiato.txt"), "dopo")
+        File.SetLastWriteTime(Path.Combine(modelliSrc, "cambiato.txt"), Now.AddMinutes(1))
+        File.WriteAllText(Path.Combine(modelliSrc, "nuovo.txt"), "nuovo")
+        File.Delete(Path.Combine(modelli, "nuovo.txt"))
         Dim errore As Exception = Nothing
         Dim th As New Threading.Thread(Sub()
                                            Try
@@ -78,6 +86,13 @@ Public Class ServerTests
     Private s As ServerFixture
     Public Sub New(s As ServerFixture)
         Me.s = s
+    End Sub
+
+    <Fact>
+    Public Sub Start_SyncsModelli_NewAndChangedFilesCome_AFileOnlyInModelliStays()
+        Assert.Equal("nuovo", File.ReadAllText(Path.Combine(s.modelli, "nuovo.txt")))
+        Assert.Equal("dopo", File.ReadAllText(Path.Combine(s.modelli, "cambiato.txt")))
+        Assert.Equal("solo qui", File.ReadAllText(Path.Combine(s.modelli, "soloModelli.txt")))
     End Sub
 
     <Fact>

@@ -12,12 +12,23 @@ Public Class ClientFixture
     Implements IDisposable
 
     Private server As Process
-    Public ReadOnly cartella As String = AppDomain.CurrentDomain.BaseDirectory
 
     Public Sub New()
-        ' a copy of the server's folder, on this test project's own port
+        server = Process.Start(New ProcessStartInfo("mono", "ZENLEVIO.exe /service") With {.WorkingDirectory = fnCartellaServer(), .UseShellExecute = False})
+        fnAttendiServer()
+        fnFileClient()
+
+        nsClient.modAvvio.fnRegisterType()
+        nsClient.modAvvio.app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
+        nsClient.modAvvio.app.config.ndLoad(Path.Combine(nsClient.modAvvio.app.path, "_configClient.txt"))
+        nsClient.modAvvio.app.mdb = New ns.nsDB.clsMdbDb(Path.Combine(nsClient.modAvvio.app.path, "db.mdb"), False)
+        nsClient.modAvvio.fnInitializeApplicationConnect()
+    End Sub
+
+    ''' <summary>A copy of the server's folder, on this test project's own port; its path.</summary>
+    Public Shared Function fnCartellaServer() As String
         Dim cartellaServer As String = Path.Combine(Path.GetTempPath(), "server" & porta.numero)
-        Dim origine As String = Path.GetFullPath(Path.Combine(cartella, "..", "..", "..", "..", "..", "005_ZENLEVIO", "src", "bin", "Debug", "net48"))
+        Dim origine As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "005_ZENLEVIO", "src", "bin", "Debug", "net48"))
         For Each f In Directory.GetFiles(origine, "*", SearchOption.AllDirectories)
             Dim dest As String = Path.Combine(cartellaServer, f.Substring(origine.Length + 1))
             Directory.CreateDirectory(Path.GetDirectoryName(dest))
@@ -26,8 +37,13 @@ Public Class ClientFixture
         Directory.CreateDirectory(Path.Combine(cartellaServer, "_clientUpdate", "modelli"))
         Dim config As String = Path.Combine(cartellaServer, "_configServer.txt")
         File.WriteAllText(config, File.ReadAllText(config).Replace("8085", porta.numero.ToString))
-        server = Process.Start(New ProcessStartInfo("mono", "ZENLEVIO.exe /service") With {.WorkingDirectory = cartellaServer, .UseShellExecute = False})
+        Return cartellaServer
+    End Function
+
+    ''' <summary>Waits until the server listens on this project's port; errore gives what stopped its start, if any.</summary>
+    Public Shared Sub fnAttendiServer(Optional errore As Func(Of Exception) = Nothing)
         For i = 1 To 150
+            If Not IsNothing(errore) AndAlso Not IsNothing(errore()) Then Throw New Exception("server", errore())
             Try
                 Using c As New TcpClient("127.0.0.1", porta.numero)
                 End Using
@@ -36,17 +52,16 @@ Public Class ClientFixture
                 Threading.Thread.Sleep(200)
             End Try
         Next
+    End Sub
+
+    ''' <summary>The client's files in this test assembly's folder (its program folder): db.mdb and Settings.mdb as text, and the config pointing at this project's server.</summary>
+    Public Shared Sub fnFileClient()
+        Dim cartella As String = AppDomain.CurrentDomain.BaseDirectory
         Dim src As String = Path.Combine(cartella, "..", "..", "..", "..", "..", "008_nsRifiutiP", "src")
         For Each f In {"db.mdb.sql", "Settings.mdb.sql"}
             If Not File.Exists(Path.Combine(cartella, f)) Then File.Copy(Path.Combine(src, f), Path.Combine(cartella, f))
         Next
         File.WriteAllText(Path.Combine(cartella, "_configClient.txt"), "nomeServer = 127.0.0.1" & vbCrLf & "portaServer = " & porta.numero & vbCrLf)
-
-        nsClient.modAvvio.fnRegisterType()
-        nsClient.modAvvio.app = ns._Modulo.ui.Resolve(Of nsClient.clsApp)()
-        nsClient.modAvvio.app.config.ndLoad(Path.Combine(nsClient.modAvvio.app.path, "_configClient.txt"))
-        nsClient.modAvvio.app.mdb = New ns.nsDB.clsMdbDb(Path.Combine(nsClient.modAvvio.app.path, "db.mdb"), False)
-        nsClient.modAvvio.fnInitializeApplicationConnect()
     End Sub
 
     ''' <summary>
@@ -85,7 +100,7 @@ Public Class ClientFixture
     ''' The client's login: the login form, filled and confirmed as a user does; a message box that
     ''' follows it (the program's expiry notice) is confirmed too.
     ''' </summary>
-    Public Function fnLogin(user As String, pwd As String, Optional login As Action = Nothing) As Boolean
+    Public Shared Function fnLogin(user As String, pwd As String, Optional login As Action = Nothing) As Boolean
         Dim fatto As Boolean = False
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick, Sub()
@@ -117,9 +132,4 @@ Public Class ClientFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not server.HasExited Then server.Kill()
     End Sub
-End Class
-
-<CollectionDefinition("client")>
-Public Class ClientCollection
-    Implements ICollectionFixture(Of ClientFixture)
 End Class

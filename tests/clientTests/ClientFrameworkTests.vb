@@ -6,7 +6,7 @@ Public Class ClientFrameworkTests
     Private c As ClientFixture
     Public Sub New(c As ClientFixture)
         Me.c = c
-        If IsNothing(app.user) OrElse app.user.id <= 0 Then Assert.True(c.fnLogin("Amministratore", "admin"))
+        If IsNothing(app.user) OrElse app.user.id <= 0 Then Assert.True(ClientFixture.fnLogin("Amministratore", "admin"))
     End Sub
 
     <Fact>

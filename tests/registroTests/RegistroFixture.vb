@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports Xunit
 
@@ -16,21 +15,11 @@ Public Class RegistroFixture
     ''' <summary>A customer code that ZENLEVIO's ndGetScadenza knows.</summary>
     Public Const codiceCliente As String = "demoND184362012"
     Private server As AppDomain
-    Public ReadOnly cartella As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly stampe As String = Path.Combine(Path.GetTempPath(), "stampe" & porta.numero)
     Public avvio As nsRifiutiP.frmAvvio
 
     Public Sub New()
-        Dim cartellaServer As String = Path.Combine(Path.GetTempPath(), "server" & porta.numero)
-        Dim origine As String = Path.GetFullPath(Path.Combine(cartella, "..", "..", "..", "..", "..", "005_ZENLEVIO", "src", "bin", "Debug", "net48"))
-        For Each f In Directory.GetFiles(origine, "*", SearchOption.AllDirectories)
-            Dim dest As String = Path.Combine(cartellaServer, f.Substring(origine.Length + 1))
-            Directory.CreateDirectory(Path.GetDirectoryName(dest))
-            File.Copy(f, dest, True)
-        Next
-        Directory.CreateDirectory(Path.Combine(cartellaServer, "_clientUpdate", "modelli"))
-        Dim config As String = Path.Combine(cartellaServer, "_configServer.txt")
-        File.WriteAllText(config, File.ReadAllText(config).Replace("8085", porta.numero.ToString))
+        Dim cartellaServer As String = ClientFixture.fnCartellaServer()
         ' this assembly beside the server's, for fnCodiceCliente in the server's domain
         File.Copy(GetType(RegistroFixture).Assembly.Location, Path.Combine(cartellaServer, Path.GetFileName(GetType(RegistroFixture).Assembly.Location)), True)
         server = AppDomain.CreateDomain("server" & porta.numero, Nothing, New AppDomainSetup With {.ApplicationBase = cartellaServer, .ConfigurationFile = Path.Combine(cartellaServer, "ZENLEVIO.exe.config")})
@@ -43,24 +32,11 @@ Public Class RegistroFixture
                                            End Try
                                        End Sub) With {.IsBackground = True}
         th.Start()
-        For i = 1 To 150
-            If Not IsNothing(errore) Then Throw New Exception("server", errore)
-            Try
-                Using c As New TcpClient("127.0.0.1", porta.numero)
-                End Using
-                Exit For
-            Catch ex As SocketException
-                Threading.Thread.Sleep(200)
-            End Try
-        Next
+        ClientFixture.fnAttendiServer(Function() errore)
         server.DoCallBack(AddressOf clsServer.fnCodiceCliente)
 
         Environment.SetEnvironmentVariable("OFFICE_STAMPE", stampe)
-        Dim src As String = Path.Combine(cartella, "..", "..", "..", "..", "..", "008_nsRifiutiP", "src")
-        For Each f In {"db.mdb.sql", "Settings.mdb.sql"}
-            If Not File.Exists(Path.Combine(cartella, f)) Then File.Copy(Path.Combine(src, f), Path.Combine(cartella, f))
-        Next
-        File.WriteAllText(Path.Combine(cartella, "_configClient.txt"), "nomeServer = 127.0.0.1" & vbCrLf & "portaServer = " & porta.numero & vbCrLf)
+        ClientFixture.fnFileClient()
         avvio = fnAvvia("Amministratore", "admin")
     End Sub
 
@@ -84,30 +60,7 @@ Public Class RegistroFixture
         app.mdb = New ns.nsDB.clsMdbDb(Path.Combine(app.path, "db.mdb"), False)
         asm.GetType("nsRifiutiP.modAvvio").GetField("app").SetValue(Nothing, app)
         fnPasso(f, "fnInitializeApplicationConnect")
-        Dim fatto As Boolean = False
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each frm As Form In Application.OpenForms
-                                   If TypeOf frm Is nsLogin.frmLogin AndAlso Not fatto Then
-                                       fatto = True
-                                       frm.Controls.Find("cmbUtente", True)(0).Text = user
-                                       frm.Controls.Find("txtPassword", True)(0).Text = pwd
-                                       DirectCast(frm.Controls.Find("OK", True)(0), Button).PerformClick()
-                                       Exit For
-                                   ElseIf fatto AndAlso frm.GetType.Name = "MessageBoxForm" Then
-                                       frm.Close()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            fnPasso(f, "fnLogin")
-            Application.DoEvents()
-        Finally
-            t.Stop()
-        End Try
-        If nsClient.modAvvio.app.user.id <= 0 Then Throw New Exception("login")
+        If Not ClientFixture.fnLogin(user, pwd, Sub() fnPasso(f, "fnLogin")) Then Throw New Exception("login")
         ' the main window as the user sees it; its start timer (the steps above) is stopped before it fires
         f.Show()
         DirectCast(GetType(nsClient.frmModelloAvvio).GetProperty("tmrAvvio", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Timer).Enabled = False

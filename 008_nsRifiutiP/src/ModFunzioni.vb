@@ -27,4 +27,15 @@ Public Module modFunzioni
             End If
         Next
     End Sub
+
+    ''' <summary>
+    ''' The text fields never filled are NULL in the rows read; the prints take them as empty.
+    ''' </summary>
+    Public Sub svuotaTestiNulli(ByVal ParamArray righe() As DataRow)
+        For Each dr As DataRow In righe
+            For Each col As DataColumn In dr.Table.Columns
+                If col.DataType Is GetType(String) AndAlso IsDBNull(dr(col)) Then dr(col) = ""
+            Next
+        Next
+    End Sub
 End Module

@@ -28,10 +28,7 @@ Public Class clsStampaDdt
 
         DR = nsClient.modAvvio.db.fnExeDR("Select D.* from ddt D where D.id=" & _id)
         dt = nsClient.modAvvio.db.fnExeDT("Select DA.* from ddt_articoli DA where DA.id_padre=" & _id & " order by DA.nRiga")
-        ' Text fields never filled are NULL; they print as empty.
-        For Each col As DataColumn In DR.Table.Columns
-            If col.DataType Is GetType(String) AndAlso IsDBNull(DR(col)) Then DR(col) = ""
-        Next
+        svuotaTestiNulli(DR)
 
         'Destinatario=Committente
         valori = New Dictionary(Of String, String)(New ndGen.clsCaseInsensitiveEqualityComparer)

@@ -29,12 +29,7 @@ Public Class clsStampaFormulario
         DRformulario = nsClient.modAvvio.db.fnExeDR("Select F.*,Lsf.value as statoFisicoDesc,Lcp.value as classePericolositaDesc from formulari F " _
                         & "left join _list Lsf on Lsf.nameList='statoFisico' and Lsf.code=F.statoFisico " _
                         & "left join _list Lcp on Lcp.nameList='classePericolosita' and Lcp.code=F.classePericolosita where F.id=" & _idFormulari)
-        ' Text fields never filled are NULL; they print as empty.
-        For Each dr As DataRow In {DRProduttore, DRformulario}
-            For Each col As DataColumn In dr.Table.Columns
-                If col.DataType Is GetType(String) AndAlso IsDBNull(dr(col)) Then dr(col) = ""
-            Next
-        Next
+        svuotaTestiNulli(DRProduttore, DRformulario)
 
         ' Each placeholder is added exactly once on every path. Add throws on a duplicate key, and
         ' this comparer also treats keys that differ only in case as duplicates.

@@ -309,12 +309,8 @@ Public Class frmStampaRegCS
     cm.Parameters.Add("@daData", SqlDbType.DateTime).Value = New Date(par.anno, 1, 1)
     cm.Parameters.Add("@aData", SqlDbType.DateTime).Value = New Date(par.anno, 12, 31)
     Dim dt As DataTable = db.fnExeDT(cm)
-    ' Text fields never filled (codAttivitaDest of a carico, the intermediary) are NULL; they print as empty.
-    For Each r As DataRow In dt.Rows
-      For Each col As DataColumn In dt.Columns
-        If col.DataType Is GetType(String) AndAlso IsDBNull(r(col)) Then r(col) = ""
-      Next
-    Next
+    ' codAttivitaDest of a carico and the intermediary are never filled
+    svuotaTestiNulli(dt.Select())
     If dt.Rows.Count = 0 Then
       MsgBox("Nessuna operazione da stampare con i criteri specificati.", MsgBoxStyle.Information, "Attenzione")
       Return False

@@ -21,7 +21,7 @@ Public Interface iCtlAssociato
     Sub fnClearErr()
 End Interface
 
-''' <summary>Controllo legato a una colonna (ndNomeCampo, di default il Name del controllo) di un record.</summary>
+''' <summary>Controllo legato a una colonna (ndNomeCampo, il Name del controllo) di un record.</summary>
 Public Interface iCtlAssociatoSingoloCampo
     Inherits iCtlAssociato
     ReadOnly Property ndNomeCampo As String

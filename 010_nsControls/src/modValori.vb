@@ -78,7 +78,6 @@ Friend Module modValori
 
     ''' <summary>Testo per un'espressione DataTable (Select/RowFilter): stringa tra apici, numeri invariant.</summary>
     Friend Function fnLiteral(ByVal v As Object) As String
-        If TypeOf v Is String Then Return "'" & CStr(v).Replace("'", "''") & "'"
         If TypeOf v Is Date Then Return "#" & CDate(v).ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "#"
         If TypeOf v Is IFormattable Then Return DirectCast(v, IFormattable).ToString(Nothing, CultureInfo.InvariantCulture)
         Return "'" & CStr(v).Replace("'", "''") & "'"

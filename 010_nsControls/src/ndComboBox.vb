@@ -35,7 +35,7 @@ Public Class ndComboBox
 
     ''' <summary>
     ''' Voci dalla lista: filtro (espressione DataTable) e orderBy (es. "rda,id") scelgono e ordinano le
-    ''' righe; colValue Nothing vuol dire "id"; gli argomenti booleani non sono usati.
+    ''' righe; colValue Nothing vuol dire "id" (colDisplay per una lista che salva il valore mostrato); gli argomenti booleani non sono usati.
     ''' </summary>
     Public Sub setList(ByVal lista As clsSourceControlList, ByVal blnValoreId As Boolean, ByVal colDisplay As String, ByVal filtro As ns.iFilter, ByVal colValue As Object, ByVal orderBy As String, ByVal blnAltro As Boolean, ByVal blnAltro2 As Boolean)
         fnSetList(lista, colDisplay, filtro, colValue, orderBy)

@@ -3,7 +3,7 @@ Imports ns.nsDB
 
 ''' <summary>
 ''' Base dei controlli di un campo (ndTextBox, ndCheckBox, ndComboBox): un'etichetta e un editor, legati
-''' alla colonna ndNomeCampo (di default il Name del controllo) di un record di clsDati. Con
+''' alla colonna ndNomeCampo (il Name del controllo) di un record di clsDati. Con
 ''' ndAggAutomatico ogni modifica è scritta subito nel record e segnalata con evDataValueChanged.
 ''' </summary>
 Public MustInherit Class ndControlloSingolo
@@ -44,8 +44,6 @@ Public MustInherit Class ndControlloSingolo
     Private _stato As New clsStato
     Private _visualizzaMessaggio As delVisualizzaMessaggio
 
-    Protected dati As clsDati
-    Protected datiInfo As clsDatiInfo
     Private _dr As DataRow
     Protected _value As Object = DBNull.Value
     Private _valoreIniziale As Object = DBNull.Value
@@ -57,7 +55,7 @@ Public MustInherit Class ndControlloSingolo
     ''' <summary>True mentre il controllo scrive nell'editor (i cambi dell'editor non sono dell'utente).</summary>
     Protected inMostra As Boolean
 
-    ' lista di valori (setList): si salva l'id, si mostra colDisplay
+    ' lista di valori (setList): si salva colValue, si mostra colDisplay
     Protected lista As clsSourceControlList
     Protected colDisplay As String
     Protected colValue As String = "id"
@@ -258,14 +256,12 @@ Public MustInherit Class ndControlloSingolo
 #End Region
 
 #Region "iCtlAssociato"
+    ''' <summary>Il controllo legge il suo record in fnAssocia.</summary>
     Public Sub fnInitialize(ByVal dati As clsDati, ByVal datiInfo As clsDatiInfo) Implements iCtlAssociato.fnInitialize
-        Me.dati = dati
-        Me.datiInfo = datiInfo
     End Sub
 
     ''' <summary>Lega il controllo al record idRecord (se -1, al record idxRecord) della tabella nomeTabella.</summary>
     Public Sub fnAssocia(ByVal dati As clsDati, ByVal nomeTabella As String, ByVal idxRecord As Integer, ByVal idRecord As Long) Implements iCtlAssociatoSingoloCampo.fnAssocia
-        Me.dati = dati
         Dim t As clsDati = dati
         If Not String.IsNullOrEmpty(nomeTabella) AndAlso dati.lstTabelleMolti IsNot Nothing AndAlso dati.lstTabelleMolti.ContainsKey(nomeTabella) Then t = dati.lstTabelleMolti(nomeTabella)
         Dim idx As Integer = If(idRecord <> -1, t.getRowIndex(idRecord), idxRecord)

@@ -62,8 +62,8 @@ Public Class clsGriglia
     End Property
 
     ''' <summary>
-    ''' Imposta la griglia per il modello "lista" (sola lettura, selezione di una riga intera); le
-    ''' colonne sono quelle della sorgente dati, senza id, chiavi esterne (id_...) e binari.
+    ''' Imposta la griglia per il modello "lista" (con blnLista sola lettura, selezione di una riga intera); le
+    ''' colonne sono quelle della sorgente dati (id, chiavi esterne id_... e binari nascosti al caricamento).
     ''' </summary>
     Public Sub fnInitialize(Optional ByVal blnLista As Boolean = True)
         dgv.AutoGenerateColumns = True

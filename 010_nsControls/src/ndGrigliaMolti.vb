@@ -31,12 +31,10 @@ Public Class ndGrigliaMolti
     Private lstColonne As New List(Of clsColonna)
     Private lstLarghezze As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
     Private _nomeTabella As String
-    Private _dati As clsDati
     Private _datiInfo As clsDatiInfo
     Private _figli As clsDati
     Private _aggAutomatico As Boolean
     Private _readOnly As Boolean
-    Private _visualizzaMessaggio As delVisualizzaMessaggio
     Private _iniziale As String = ""
     Private inSync As Boolean
     Private cellErrFormato As New HashSet(Of DataGridViewCell)
@@ -224,12 +222,10 @@ Public Class ndGrigliaMolti
 
 #Region "iCtlAssociatoMolti"
     Public Sub fnInitialize(ByVal dati As clsDati, ByVal datiInfo As clsDatiInfo) Implements iCtlAssociato.fnInitialize
-        _dati = dati
         _datiInfo = datiInfo
     End Sub
 
     Public Sub fnAssocia(ByVal dati As clsDati, ByVal datiInfo As clsDatiInfo) Implements iCtlAssociatoMolti.fnAssocia
-        _dati = dati
         _datiInfo = datiInfo
         _figli = Nothing
         If dati.lstTabelleMolti IsNot Nothing AndAlso dati.lstTabelleMolti.ContainsKey(ndNomeTabella) Then _figli = dati.lstTabelleMolti(ndNomeTabella)
@@ -238,9 +234,9 @@ Public Class ndGrigliaMolti
         fnAggiornaAspetto(enAggiornaAspetto.tutto)
     End Sub
 
+    ''' <summary>La griglia mostra i suoi errori nelle celle, non nel messaggio del form.</summary>
     Public WriteOnly Property ndVisualizzaMessaggio As delVisualizzaMessaggio Implements iCtlAssociato.ndVisualizzaMessaggio
         Set(ByVal value As delVisualizzaMessaggio)
-            _visualizzaMessaggio = value
         End Set
     End Property
 

@@ -114,7 +114,7 @@ Public Class ndTextBox
     End Property
 
     ''' <summary>
-    ''' Lista di valori: si salva la colonna colValue (Nothing: "id") della riga scelta, si mostra colDisplay.
+    ''' Lista di valori: si salva la colonna colValue (Nothing: "id", o colDisplay per una lista che salva il valore mostrato) della riga scelta, si mostra colDisplay.
     ''' filtro limita le righe; gli altri argomenti non sono usati.
     ''' </summary>
     Public Sub setList(ByVal lista As clsSourceControlList, ByVal blnValoreId As Boolean, ByVal colDisplay As String, ByVal filtro As ns.iFilter, ByVal colValue As Object, ByVal blnAltro As Boolean)

@@ -2,11 +2,11 @@
 Public Class clsDocGest
 End Class
 
-''' <summary>Funzioni di utilità dei controlli (nessuna è chiamata dai form; il modulo è solo importato).</summary>
+''' <summary>Modulo importato dai form (frmAnnullaStampaRegCS); non ha membri.</summary>
 Public Module modUtility
 End Module
 
-''' <summary>Form base di tutti i form del client.</summary>
+''' <summary>Form base dei modelli di form del client (frmModello, frmModelloMod).</summary>
 Public Class frmBase
     Inherits Form
 End Class

@@ -94,7 +94,7 @@ Public Class clsBlocchi
         If recordE.Count > 0 AndAlso dati.lstRecord(0).Table.Columns.Contains("deleted") Then
             For n = 0 To dati.lstRecord.Count - 1
                 If IsNothing(datiOld(n)) Then Continue For
-                If dati(n)("deleted") Then
+                If dati(n)("deleted") AndAlso Not _object.ndIsEqual(dati(n)("deleted"), datiOld(n)("deleted"), False) Then
                     If recordE.ContainsKey(dati.id(n)) Then
                         ris.Add(dati.id(n), "deleted", "Record non eliminabile")
                     End If

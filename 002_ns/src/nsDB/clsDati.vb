@@ -193,9 +193,9 @@ Public Class clsDati
     Private Function _newRow(nRigaInsert As Integer, lstDefault As Dictionary(Of String, Object)) As System.Data.DataRow
         Dim dr As System.Data.DataRow = _gest.fnNewRowEx(nomeTabella, blnFiglio)
         dr(key) = _gest.fnNewId(nomeTabella)
-        ' Needs tabPadre to be a root with at least one record, otherwise the id getter or the
-        ' Nothing parent throws.
-        dr("id_Padre") = tabPadre.id
+        ' A child needs tabPadre to be a root with at least one record, otherwise the id getter
+        ' throws. A root has no parent, so id_Padre is left unset.
+        If Not IsNothing(tabPadre) Then dr("id_Padre") = tabPadre.id
         dr("nRiga") = nRigaInsert
         ' Scans backwards for the last row with a smaller nRiga and inserts after it. -1 means
         ' none was found, so it goes first. This keeps the list sorted if it already was.

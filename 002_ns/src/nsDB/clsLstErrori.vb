@@ -27,7 +27,7 @@ Public Class clsLstErrori
 
     ''' <summary>
     ''' An error for the same id and column, ignoring case, is merged into the existing entry. For
-    ''' example, "A" then "B" gives "A - B", and the later flgAvvertimento is dropped.
+    ''' example, "A" then "B" gives "A - B", and the entry stays a warning only if both are warnings.
     ''' </summary>
     Private Overloads Sub Add(ByVal errore As clsCampoErrore)
         Dim old As clsCampoErrore = fnFind(errore)
@@ -35,6 +35,7 @@ Public Class clsLstErrori
             MyBase.Add(errore)
         Else
             old.descr &= " - " & errore.descr
+            old.flgAvvertimento = old.flgAvvertimento AndAlso errore.flgAvvertimento
         End If
     End Sub
 

@@ -602,13 +602,14 @@ Public Class clsMdbDb
                     campi.Append(", " & kvp.Key & "=@" & kvp.Key)
                 End If
 
-                cmd.Parameters.Add("@" & kvp.Key, lstCampi(kvp.Key).dataType).Value = kvp.Value
+                If Not kvp.Key.Equals(key, StringComparison.OrdinalIgnoreCase) Then cmd.Parameters.Add("@" & kvp.Key, lstCampi(kvp.Key).dataType).Value = kvp.Value
 
             End If
 
         Next
 
-        cmd.CommandText = "Update " & tableName & " set " & campi.ToString & " where id=@id"
+        cmd.Parameters.Add("@" & key, lstCampi(key).dataType).Value = values(key)
+        cmd.CommandText = "Update " & tableName & " set " & campi.ToString & " where " & key & "=@" & key
         Return cmd
 
 
@@ -616,7 +617,7 @@ Public Class clsMdbDb
 
     Public Shared Sub fnCmdUpdate(cmdDaModificare As OleDbCommand, dr As DataRow)
 
-        fnCmdUpdate(cmdDaModificare, dr.Table.TableName, dr)
+        fnCmdUpdate(cmdDaModificare, dr.Table.TableName, "id", dr)
 
     End Sub
 

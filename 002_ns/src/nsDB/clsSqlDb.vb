@@ -101,17 +101,18 @@ Public Class clsSqlDb
         _pwd = pwd
         _databaseName = database
 
-        Dim nMars As String = ""
-        If mars Then
-            nMars = "MultipleActiveResultSets=true;"
-        Else
-            nMars = "MultipleActiveResultSets=false;"
-        End If
         ' Integrated Security=False makes the server authenticate with User Id and Password rather
         ' than the Windows account.
-        _StrConnection = "Data Source=" & istanza & ";Initial Catalog=" & database &
-            ";Integrated Security=False;User Id=" & user & "; Password=" & pwd & "; Min Pool Size=" & minPoolSize &
-            "; Max Pool Size=" & maxPoolSize & ";" & nMars
+        Dim csb As New SqlConnectionStringBuilder()
+        csb.DataSource = istanza
+        csb.InitialCatalog = database
+        csb.IntegratedSecurity = False
+        csb.UserID = user
+        csb.Password = pwd
+        csb.MinPoolSize = minPoolSize
+        csb.MaxPoolSize = maxPoolSize
+        csb.MultipleActiveResultSets = mars
+        _StrConnection = csb.ConnectionString
         ' The table list is read during construction, so the server must be reachable when the
         ' object is built. A getTabType override also runs here, before the derived class's field
         ' initializers and constructor body.
@@ -408,7 +409,7 @@ Public Class clsSqlDb
     <Obsolete("In teoria sostituita da ndRefreshDefinition ma bisogna verificarlo")>
     Public Sub fnRecreateView()
         Dim dt As DataTable
-        dt = fnExeDT("select table_name, view_definition from INFORMATION_SCHEMA.VIEWS")
+        dt = fnExeDT("select table_name, OBJECT_DEFINITION(OBJECT_ID(QUOTENAME(table_schema) + '.' + QUOTENAME(table_name))) as view_definition from INFORMATION_SCHEMA.VIEWS")
 
         Dim _RecCount As Integer
         Dim Pass_unica As Boolean
@@ -506,9 +507,11 @@ Public Class clsSqlDb
                 Nome = rdr.GetString(0)
                 ' Activator needs the type from getTabType to have a public constructor taking the
                 ' table name and this object, and the instance must be a clsSqlTab; otherwise this
-                ' throws. Add also throws when the comparer finds a name already present, such as
-                ' one table name in two schemas.
-                _LstTab.Add(Nome, Activator.CreateInstance(getTabType(), {Nome, Me}))
+                ' throws. A name the comparer finds already present, such as one table name in two
+                ' schemas, is kept once.
+                If Not _LstTab.ContainsKey(Nome) Then
+                    _LstTab.Add(Nome, Activator.CreateInstance(getTabType(), {Nome, Me}))
+                End If
             End While
             rdr.Close()
         End Using
@@ -616,7 +619,7 @@ Public Class clsSqlDb
     Public Shared Function fnSqlDbType(ByVal tipo As Type) As SqlDbType
 
         ' Types are compared exactly, so Nullable(Of T), Char, Guid and DateTimeOffset all throw.
-        ' String maps to VarChar, not NVarChar, and Byte() maps to Image.
+        ' String maps to NVarChar, and Byte() maps to Image.
         If tipo Is GetType(Boolean) Then
             Return SqlDbType.Bit
         ElseIf tipo Is GetType(Byte) Then
@@ -636,7 +639,7 @@ Public Class clsSqlDb
         ElseIf tipo Is GetType(DateTime) Then
             Return SqlDbType.DateTime
         ElseIf tipo Is GetType(String) Then
-            Return SqlDbType.VarChar
+            Return SqlDbType.NVarChar
         ElseIf tipo Is GetType(Byte()) Then
             Return SqlDbType.Image
         ElseIf tipo Is GetType(TimeSpan) Then
@@ -732,14 +735,14 @@ Public Class clsSqlDb
             End If
         Next
 
-        ' The WHERE clause always compares id with @id, whatever key names. @id exists only when
-        ' values holds an id entry that passes the filters above.
-        cmd.CommandText = "Update " + tableName + " set " + campiString.ToString + " where id=@id"
+        ' The WHERE clause compares the key column with its parameter, which exists only when
+        ' values holds an entry for key that passes the filters above.
+        cmd.CommandText = "Update " + tableName + " set " + campiString.ToString + " where " + key + "=@" + key
         Return cmd
     End Function
 
     Public Shared Sub fnCmdUpdate(ByVal cmdDaModificare As SqlCommand, ByVal dr As DataRow)
-        fnCmdUpdate(cmdDaModificare, dr.Table.TableName, dr)
+        fnCmdUpdate(cmdDaModificare, dr.Table.TableName, "id", dr)
     End Sub
 
     Public Shared Sub fnCmdUpdate(ByVal cmdDaModificare As DbCommand, chiave As String, ByVal dr As DataRow, ByVal ParamArray colDaEscludere() As String)

@@ -32,7 +32,7 @@ Public Class clsSqlRowUpdate(Of colKeyType)
             Me.commandTextToRefresh = True
             cmdUp.Parameters.Add(nomePar, _db(_nomeTab).lstCampi(nomePar.Substring(1)).dataType)
          End If
-         cmdUp.Parameters(nomePar).Value = value
+         cmdUp.Parameters(nomePar).Value = If(value, System.DBNull.Value)
       End Set
    End Property
 
@@ -95,7 +95,7 @@ Public Class clsSqlRowInsert(Of colKeyType)
             Me.commandTextToRefresh = True
             cmdIns.Parameters.Add(nomePar, _db(_nomeTab).lstCampi(nomePar.Substring(1)).dataType)
          End If
-         cmdIns.Parameters(nomePar).Value = value
+         cmdIns.Parameters(nomePar).Value = If(value, System.DBNull.Value)
       End Set
    End Property
 

@@ -18,6 +18,12 @@ create or replace function tsql.getdate() returns timestamp language sql stable 
 create or replace function tsql.year(timestamp) returns integer language sql immutable as 'select extract(year from $1)::integer';
 create or replace function tsql.month(timestamp) returns integer language sql immutable as 'select extract(month from $1)::integer';
 create or replace function tsql.day(timestamp) returns integer language sql immutable as 'select extract(day from $1)::integer';
+-- object_id('[dbo].[name]') of a table or view of the current database, and the schema of an object id
+create or replace function tsql.object_id(tsql.citext) returns integer language sql stable as $$select c.oid::bigint::integer from pg_class c
+  where c.relkind in ('r', 'v', 'p') and c.relnamespace = current_schema()::regnamespace
+    and coalesce(obj_description(c.oid, 'pg_class'), c.relname)::tsql.citext = btrim(regexp_replace($1::text, '^.*\.', ''), '[]') limit 1$$;
+create or replace function tsql.object_schema_name(integer) returns tsql.citext language sql stable as
+  $$select 'dbo'::tsql.citext from pg_class where oid = $1::bigint::oid$$;
 
 -- columns of the current database (= schema) with their declared names and T-SQL types, kept by the stand-in in comments 'name|type|length|precision|scale'
 create or replace view tsql.cols as

@@ -77,7 +77,7 @@ Public Class clsSqlTab
       Dim p As Object()
       Dim c As String
       myLstCampi = New Dictionary(Of String, clsField)(New ndGen.clsCaseInsensitiveEqualityComparer)
-      myDb.fnExeReader(lstParametri, "select Table_Name, Column_Name, data_type, is_nullable, numeric_precision, numeric_scale, character_maximum_length from Information_Schema.columns where table_name=@tableName  order by ordinal_position",
+      myDb.fnExeReader(lstParametri, "select Table_Name, Column_Name, data_type, is_nullable, numeric_precision, numeric_scale, character_maximum_length from Information_Schema.columns where table_name=@tableName and table_schema=object_schema_name(object_id(@tableName)) order by ordinal_position",
                        New SqlParameter() {New SqlParameter("@tableName", If(myName, String.Empty))})
       For Each p In lstParametri
          c = p(1)

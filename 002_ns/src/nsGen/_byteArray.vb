@@ -81,7 +81,7 @@ Public Module _byteArray
       z = New GZipStream(m, CompressionMode.Compress, True)
       z.Write(dati, 0, dati.Length)
       z.Close()
-      Return m.GetBuffer
+      Return m.ToArray
    End Function
    <VBXmlComment("Decomprime un array di byte e lo restituisce come risultato")>
    <VBXC_Param("dati", "Array da decomprimere")>

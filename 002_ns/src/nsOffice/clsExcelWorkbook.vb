@@ -126,7 +126,16 @@ Public Class clsExcelWorkbook
     Public Sub fnPasteArray(arr As Array, row As Integer, col As Integer, pasteArrayType As enPasteArrayType, Optional autoFit As Boolean = True)
         ' A one-dimensional array is pasted as a single column of numRows rows.
         Dim numRows As Integer = arr.GetLength(0), numCols As Integer
-        If arr.Rank = 1 Then numCols = 1 Else numCols = arr.GetLength(1)
+        If arr.Rank = 1 Then
+            numCols = 1
+            Dim col2D As Object(,) = New Object(numRows - 1, 0) {}
+            For i = 0 To numRows - 1
+                col2D(i, 0) = arr.GetValue(arr.GetLowerBound(0) + i)
+            Next
+            arr = col2D
+        Else
+            numCols = arr.GetLength(1)
+        End If
         ' The range exactly matches the array size. For example, 3 rows by 2 columns at row 5,
         ' column 2 gives "B5:C7".
         Dim rng As String = String.Format("{0}:{1}", getColumnLetter(col) & row, getColumnLetter(col + numCols - 1) & (row + numRows - 1))

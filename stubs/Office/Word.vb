@@ -92,8 +92,14 @@ Namespace Word
         wdLineStyleNone
     End Enum
 
+    Public Delegate Sub ApplicationEvents4_QuitEventHandler()
+    Public Interface ApplicationEvents4_Event
+        Event Quit As ApplicationEvents4_QuitEventHandler
+    End Interface
+
     <ProgId("Word.Application")>
     Public Class Application
+        Implements ApplicationEvents4_Event
         Friend ReadOnly Open As New List(Of Document)
         Private _active As Document
         Private _visible, _quit As Boolean
@@ -157,7 +163,10 @@ Namespace Word
         Public Sub Quit(Optional SaveChanges As Object = Nothing)
             Open.Clear()
             _quit = True
+            RaiseEvent ApplicationEvents4_Event_Quit()
         End Sub
+
+        Public Event ApplicationEvents4_Event_Quit As ApplicationEvents4_QuitEventHandler Implements ApplicationEvents4_Event.Quit
 
         Private Sub ShowDocuments()
             For Each d In Open.ToArray

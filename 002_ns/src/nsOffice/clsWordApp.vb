@@ -4,8 +4,8 @@ Imports Microsoft.Office.Interop
 Namespace nsOffice
 Public Class clsWordApp
     ''' <summary>
-    ''' Shared by every instance built with sharedWordApplication set to True. WithEvents lets the
-    ''' Quit handler clear it.
+    ''' Shared by every instance built with sharedWordApplication set to True. The Quit handler
+    ''' clears it.
     ''' </summary>
     Private Shared WithEvents _firstWord As Microsoft.Office.Interop.Word.Application
     Private _base As Microsoft.Office.Interop.Word.Application
@@ -17,7 +17,11 @@ Public Class clsWordApp
         Else
             ' The shared instance is reused only while it still responds. Otherwise a new one is
             ' started and becomes the shared instance.
-            If IsNothing(_firstWord) OrElse Not isValid(_firstWord) Then _firstWord = New Word.ApplicationClass
+            If IsNothing(_firstWord) OrElse Not isValid(_firstWord) Then
+                _firstWord = New Word.ApplicationClass
+                ' Word's Quit method hides its Quit event from Handles, so the handler is added here.
+                AddHandler CType(_firstWord, Word.ApplicationEvents4_Event).Quit, AddressOf _firstWord_Quit
+            End If
             _base = _firstWord
         End If
         ' Dialogs are suppressed so that automation calls are not held up waiting for the user.

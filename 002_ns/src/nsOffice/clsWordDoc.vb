@@ -358,12 +358,12 @@ Public Class clsWordDoc
                 For j = 0 To rowTmp.Table.Columns.Count - 1
                     strStr = kvp.Key & "_" & rowTmp.Table.Columns(j).ColumnName
                     If par.lstFormat.ContainsKey(strStr) Then
-                        Dim strStrValue As String = _object.nvl(rowTmp(j), "")
+                        Dim strStrValue As String = String.Format("{0:" & par.lstFormat(strStr) & "}", rowTmp(j))
                         If tuttoMaiuscolo Then
                             strStrValue = strStrValue.ToUpper
                         End If
                         'ho usato il formato $nomeTabella_nomeCampo$, perchè la funzione stringa.Format non va bene
-                        fnReplace("$" & strStr & "$", String.Format("{0:" & par.lstFormat(strStr) & "}", strStrValue), False, False, False)
+                        fnReplace("$" & strStr & "$", strStrValue, False, False, False)
 
                     ElseIf IsDBNull(rowTmp(j)) Then
                         fnReplace("$" & strStr & "$", "", False, False, False)
@@ -398,12 +398,12 @@ Public Class clsWordDoc
             For j = 0 To rowTmp.Table.Columns.Count - 1
                 strStr = kvp.Key & "_" & rowTmp.Table.Columns(j).ColumnName
                 If par.lstFormat.ContainsKey(strStr) Then
-                    Dim strStrValue As String = _object.nvl(rowTmp(j), "")
+                    Dim strStrValue As String = String.Format("{0:" & par.lstFormat(strStr) & "}", rowTmp(j))
                     If tuttoMaiuscolo Then
                         strStrValue = strStrValue.ToUpper
                     End If
                     'ho usato il formato $nomeTabella_nomeCampo$, perchè la funzione stringa.Format non va bene
-                    fnReplaceEveryWhere("$" & strStr & "$", String.Format("{0:" & par.lstFormat(strStr) & "}", strStrValue))
+                    fnReplaceEveryWhere("$" & strStr & "$", strStrValue)
 
                 ElseIf IsDBNull(rowTmp(j)) Then
                     fnReplaceEveryWhere("$" & strStr & "$", "")

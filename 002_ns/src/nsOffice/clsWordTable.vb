@@ -79,7 +79,7 @@ Namespace nsOffice
 			_wordDoc.ndBase.Application.Selection.End = ndBase.Cell(nRigaDaDupl + 1 + nVOlteMeno1, 1 + nCols).Range.End
 			ndBase.Application.Selection.Paste()
 
-			Return Me.ndRow(ndBase.Rows.Count - nVolte + 1)
+			Return Me.ndRow(nRigaDaDupl + nVolte)
 		End Function
 
 		Function fnSelectRow(nRiga As Integer) As clsWordTableRow

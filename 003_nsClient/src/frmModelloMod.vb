@@ -180,6 +180,10 @@ Partial Public Class frmModelloMod
         fnAssocia()
         fnAssociaEnd()
 
+        If Me.ndReadOnly Then
+            Me.ndReadOnly = True
+        End If
+
         s.opInCorso.loading = False
 
     End Sub

@@ -40,7 +40,10 @@ Public Class stsStatusVista
             Return myLblConnesso
         End Get
         Set(ByVal value As clsLblConnesso)
+            Dim idx As Integer = Me.Items.IndexOf(myLblConnesso)
+            If idx >= 0 Then Me.Items.RemoveAt(idx)
             myLblConnesso = value
+            If value IsNot Nothing Then Me.Items.Insert(Math.Max(idx, 0), value)
         End Set
     End Property
 

@@ -627,7 +627,7 @@ ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializat
             Me.Name = "btnEsportaExcel"
             MyBase.Size = New System.Drawing.Size(82, 36)
             MyBase.AutoToolTip = False
-            MyBase.Text = "Excel"
+            MyBase.Text = "Esporta in Excel"
             MyBase.Visible = False
         End Sub
 

@@ -121,6 +121,7 @@ Public Class frmMessageBox
 
         'aspetto per dare il permesso di chiudere
         dett.ShowDialog()
+        dett.Dispose()
 
 
     End Sub

@@ -16,12 +16,11 @@ Public Module modFunzioni
             ' This branch takes the highest number in range across all years, then moves it into
             ' anno.
             ris = _object.nvl(db.fnExeScalar("select max(protocollo % 100000) from " & tabella & " where (protocollo % 100000 between " & valMin & " and " & valMax & ") and id<>" & myId, t), 0)
-            ris += anno * 100000
+            If ris <> 0 Then ris += anno * 100000
         Else
             ris = _object.nvl(db.fnExeScalar("select max(protocollo) from " & tabella & " where (protocollo % 100000 between " & valMin & " and " & valMax & ") and protocollo/100000=" & anno & " and id<>" & myId, t), 0)
         End If
-        ' In the per-year branch, zero means nothing in the range matched. Numbering then starts
-        ' at valMin+1.
+        ' Zero means nothing in the range matched. Numbering then starts at valMin+1.
         If ris = 0 Then
             Return anno * 100000 + valMin + 1
         Else

@@ -13,7 +13,7 @@ Public Module _byteArray
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ndToStr(ByVal arrByte() As Byte) As String
         If IsNothing(arrByte) Then Return ""
-        Return System.Text.ASCIIEncoding.Default.GetString(arrByte)
+        Return System.Text.Encoding.ASCII.GetString(arrByte)
     End Function
 
     ''' <summary>
@@ -123,7 +123,7 @@ Public Module _byteArray
             If ((i + 1) * 2 >= maxCodeLength) Then Exit For
         Next
 
-        If ((i + 1) * 2 > maxCodeLength) Then
+        If (i < arrayByte.Length AndAlso (i + 1) * 2 > maxCodeLength) Then
             Return s.Substring(0, s.Length - 1)
         Else
             Return s
@@ -245,13 +245,15 @@ Public Module _byteArray
     Public Sub ndUnzip(ByVal dati() As Byte, streamOutput As System.IO.Stream)
         Dim arrByte(999) As Byte
 
-        Dim sm As New System.IO.MemoryStream(dati)
-        Dim gz As New System.IO.Compression.GZipStream(sm, System.IO.Compression.CompressionMode.Decompress, True)
-        While (True)
-            Dim lenLetti As Integer = gz.Read(arrByte, 0, 1000)
-            If (lenLetti = 0) Then Exit Sub
-            streamOutput.Write(arrByte, 0, lenLetti)
-        End While
+        Using sm As New System.IO.MemoryStream(dati)
+            Using gz As New System.IO.Compression.GZipStream(sm, System.IO.Compression.CompressionMode.Decompress, True)
+                While (True)
+                    Dim lenLetti As Integer = gz.Read(arrByte, 0, 1000)
+                    If (lenLetti = 0) Then Exit Sub
+                    streamOutput.Write(arrByte, 0, lenLetti)
+                End While
+            End Using
+        End Using
     End Sub
     Private Function ndGetEncoderInfo(ByVal mimeType As String) As Drawing.Imaging.ImageCodecInfo
 

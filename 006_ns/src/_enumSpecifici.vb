@@ -10,10 +10,10 @@ Public Module _enumSpecifici
             Case SqlDbType.BigInt, SqlDbType.Int, SqlDbType.SmallInt, SqlDbType.TinyInt
                 Return ndEnum.enTypeCategory.numeroIntero
 
-            Case SqlDbType.Decimal, SqlDbType.Money, SqlDbType.Float, SqlDbType.Real
+            Case SqlDbType.Decimal, SqlDbType.Money, SqlDbType.SmallMoney, SqlDbType.Float, SqlDbType.Real
                 Return ndEnum.enTypeCategory.numeroDecimale
 
-            Case SqlDbType.Date, SqlDbType.DateTime, SqlDbType.SmallDateTime
+            Case SqlDbType.Date, SqlDbType.DateTime, SqlDbType.DateTime2, SqlDbType.SmallDateTime, SqlDbType.DateTimeOffset
                 Return ndEnum.enTypeCategory.data
 
             Case SqlDbType.Time
@@ -51,8 +51,9 @@ Public Module _enumSpecifici
             Case SqlDbType.Char, SqlDbType.NChar, SqlDbType.NText, SqlDbType.NVarChar, _
                  SqlDbType.Text, SqlDbType.VarChar : Return GetType(String)
 
-            Case SqlDbType.Date, SqlDbType.DateTime, SqlDbType.DateTime2, SqlDbType.SmallDateTime, _
-                 SqlDbType.Time, SqlDbType.DateTimeOffset : Return GetType(DateTime)
+            Case SqlDbType.Date, SqlDbType.DateTime, SqlDbType.DateTime2, SqlDbType.SmallDateTime : Return GetType(DateTime)
+            Case SqlDbType.Time : Return GetType(TimeSpan)
+            Case SqlDbType.DateTimeOffset : Return GetType(DateTimeOffset)
 
             Case SqlDbType.Binary, SqlDbType.Image, SqlDbType.VarBinary : Return GetType(Byte())
 

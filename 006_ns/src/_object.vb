@@ -131,6 +131,8 @@ Public Module _object
             End If
         ElseIf TypeOf (obj1) Is DateTime Then
             Return CType(obj1, DateTime).CompareTo(CType(obj2, DateTime)) < 0
+        ElseIf TypeOf (obj1) Is TimeSpan Then
+            Return CType(obj1, TimeSpan).CompareTo(CType(obj2, TimeSpan)) < 0
         ElseIf TypeOf (obj1) Is Boolean Then
             ' VB converts True to -1 and False to 0, so the greater-than puts False before True:
             ' False gives 0 > -1.
@@ -153,8 +155,16 @@ Public Module _object
             Dim b1 As Byte() = obj1
             Dim b2 As Byte() = obj2
 
-            ' Byte arrays are ordered by length alone; their contents are not looked at.
-            Return (b1.Length < b2.Length)
+            ' Byte arrays are ordered by length first, then by their first differing byte.
+            If b1.Length <> b2.Length Then
+                Return (b1.Length < b2.Length)
+            End If
+            For I As Integer = 0 To b1.Length - 1
+                If b1(I) <> b2(I) Then
+                    Return b1(I) < b2(I)
+                End If
+            Next
+            Return False
         Else
             Throw New Exception("La funzione ndIsLess non supporta il tipo " + obj1.GetType.Name)
         End If

@@ -95,11 +95,10 @@ Public Class clsDbMdbRowQuery
                     str1.Append(param.fieldName)
                     str1.Append("=")
                     str1.Append("@" & param.fieldName)
+                    ' Parameters are added in the same order as their placeholders, set clause
+                    ' first and where clause after, because OleDb binds them by position.
+                    _cmdUp.Parameters.Add(param.fieldName, param.mdbParameter.OleDbType).Value = param.mdbParameter.Value
                 End If
-                ' Every column gets a parameter here, in _lstPar order, including identity and
-                ' excluded columns that are left out of the set clause, so the refresh path can
-                ' later find each one by name.
-                _cmdUp.Parameters.Add(param.fieldName, param.mdbParameter.OleDbType).Value = param.mdbParameter.Value
             Next
             If Not virg Then
                 ' The set clause needs at least one assignment; this relies on the table having a
@@ -116,6 +115,7 @@ Public Class clsDbMdbRowQuery
                     and1 = True
                 End If
                 str1.Append(param.fieldName & "=@" & param.fieldName)
+                _cmdUp.Parameters.Add(param.fieldName, param.mdbParameter.OleDbType).Value = param.mdbParameter.Value
             Next
             _cmdUp.CommandText = str1.ToString
             _cmdUpToRefresh = False
@@ -208,6 +208,10 @@ Public Class clsDbMdbRowQuery
             ' The insert command has no parameters for identity columns, so looking them up by
             ' name would fail.
             If param.isIdentity AndAlso queryType = enQueryType.insert Then
+                Continue For
+            End If
+            ' The update command has no parameters for excluded columns that are not keys.
+            If queryType = enQueryType.update AndAlso Not param.isKey AndAlso (param.isIdentity OrElse param.flgExcludeFromUpdate) Then
                 Continue For
             End If
             cmdToRefresh.Parameters(param.fieldName).Value = param.mdbParameter.Value

@@ -17,7 +17,9 @@ Public Class clsDbSql
     Public Sub New(ByVal istanza As String, ByVal database As String, ByVal user As String, ByVal pwd As String, ByVal minPoolSize As Integer, ByVal maxPoolSize As Integer)
         ' MultipleActiveResultSets allows several open readers on one connection. The pool
         ' sizes are inserted as given.
-        _StrConnection = "Data Source=" & istanza & ";Initial Catalog=" & database & ";Integrated Security=False;User Id=" & user & "; Password=" & pwd & "; Min Pool Size=" & minPoolSize & "; Max Pool Size=" & maxPoolSize & ";MultipleActiveResultSets=true;"
+        Dim csb As New SqlConnectionStringBuilder With {.DataSource = istanza, .InitialCatalog = database, .IntegratedSecurity = False, .UserID = user,
+            .Password = pwd, .MinPoolSize = minPoolSize, .MaxPoolSize = maxPoolSize, .MultipleActiveResultSets = True}
+        _StrConnection = csb.ConnectionString
         _databaseName = database
         _info = New clsInfoSql(Me)
     End Sub
@@ -136,7 +138,7 @@ Public Class clsDbSql
                             Exit For
                         End If
                     Next
-                    If IsNothing(_sqlDbType) Then Throw New Exception("Tipo non trovato")
+                    If _sqlDbType = -1 Then Throw New Exception("Tipo non trovato")
                 End If
                 Return _sqlDbType
             End Get
@@ -238,7 +240,11 @@ Public Class clsDbSql
                 If IsNothing(_cmd.Connection) Then
                     Using cn As SqlConnection = _table.ndDb.ndOpenCn
                         _cmd.Connection = cn
-                        Return _DbCommand.ndExeNonQuery(_cmd)
+                        Try
+                            Return _DbCommand.ndExeNonQuery(_cmd)
+                        Finally
+                            _cmd.Connection = Nothing
+                        End Try
                     End Using
                 Else
                     Return _DbCommand.ndExeNonQuery(_cmd)
@@ -409,10 +415,10 @@ Public Class clsDbSql
                 Dim strWhere As String = ""
                 ' Single quotes in the column name are doubled before it goes into the SQL
                 ' literal.
-                If colName = "" Then strWhere = "1=1 or " Else strWhere = "C.name='" & colName.Replace("'", "''") & "' or "
+                If colName = "" Then strWhere = "1=0 or " Else strWhere = "C.name='" & colName.Replace("'", "''") & "' or "
 
                 If colNameIniziaPer = "" Then
-                    strWhere &= "1=1"
+                    strWhere &= If(colName = "", "1=1", "1=0")
                 Else
                     ' Underscores are escaped so they match literally and not any single
                     ' character, and quotes are doubled. For example, "ab_c" becomes C.name

@@ -103,11 +103,11 @@ Public Module ndMail
             Dim size As Integer = Marshal.SizeOf(GetType(MapiRecipDesc))
             Dim bufPtr As IntPtr = Marshal.AllocHGlobal(_recipients.Count * size)
 
-            Dim ptr As New Integer
-            ptr = CInt(bufPtr)
+            Dim ptr As IntPtr
+            ptr = bufPtr
             For Each mapiDesc As MapiRecipDesc In _recipients
-                Marshal.StructureToPtr(mapiDesc, CType(ptr, IntPtr), False)
-                ptr += size
+                Marshal.StructureToPtr(mapiDesc, ptr, False)
+                ptr = New IntPtr(ptr.ToInt64() + size)
             Next
 
             recipCount = _recipients.Count
@@ -124,14 +124,14 @@ Public Module ndMail
 
             Dim fileDesc As New MapiFileDesc()
             fileDesc.position = -1
-            Dim ptr As New Integer
+            Dim ptr As IntPtr
 
-            ptr = CInt(bufPtr)
+            ptr = bufPtr
             For Each strAttachment As String In _attachments
                 fileDesc.name = Path.GetFileName(strAttachment)
                 fileDesc.path = strAttachment
-                Marshal.StructureToPtr(fileDesc, CType(ptr, IntPtr), False)
-                ptr += size
+                Marshal.StructureToPtr(fileDesc, ptr, False)
+                ptr = New IntPtr(ptr.ToInt64() + size)
             Next
             fileCount = _attachments.Count
             Return bufPtr
@@ -141,25 +141,25 @@ Public Module ndMail
             ' Release unmanaged memory references for the fields in the MapiMessage
             ' and the MapiMessage itself. 
             Dim size As Integer = Marshal.SizeOf(GetType(MapiRecipDesc))
-            Dim ptr As Integer
+            Dim ptr As IntPtr
 
             If msg.recips <> IntPtr.Zero Then
-                ptr = CInt(msg.recips)
+                ptr = msg.recips
                 Dim i As Integer
                 For i = 0 To msg.recipCount - 1
-                    Marshal.DestroyStructure(CType(ptr, IntPtr), GetType(MapiRecipDesc))
-                    ptr += size
+                    Marshal.DestroyStructure(ptr, GetType(MapiRecipDesc))
+                    ptr = New IntPtr(ptr.ToInt64() + size)
                 Next
                 Marshal.FreeHGlobal(msg.recips)
             End If
 
             If msg.files <> IntPtr.Zero Then
                 size = Marshal.SizeOf(GetType(MapiFileDesc))
-                ptr = CInt(msg.files)
+                ptr = msg.files
                 Dim i As Integer
                 For i = 0 To msg.fileCount - 1
-                    Marshal.DestroyStructure(CType(ptr, IntPtr), GetType(MapiFileDesc))
-                    ptr += size
+                    Marshal.DestroyStructure(ptr, GetType(MapiFileDesc))
+                    ptr = New IntPtr(ptr.ToInt64() + size)
                 Next
                 Marshal.FreeHGlobal(msg.files)
             End If
@@ -358,6 +358,7 @@ Public Module ndMail
                 writer.ndWrite(att.Name)
                 writer.ndWrite(att.ContentType.MediaType)
                 Dim bytes(CInt(att.ContentStream.Length) - 1) As Byte
+                att.ContentStream.Position = 0
                 att.ContentStream.Read(bytes, 0, bytes.Length)
                 writer.ndWrite(bytes)
             Next
@@ -468,10 +469,10 @@ Public Module ndMail
         End Sub
 
         Private Sub ndSend(ByVal id As Long)
-            Dim dr As DataRow = _db.ndExeDR("select * from mail where id=" & id)
-            Dim mail As New clsMail(dr("sender"), dr("mailTo"), dr("subject"), dr("mailBody"), True)
+            Dim dr As DataRow = _db.ndExeDR("select * from " & _tableMailName & " where id=" & id)
+            Dim mail As New clsMail(dr("sender"), dr("mailTo"), dr("subject"), dr("mailBody"), CInt(dr("mailType")) = CInt(enMailType.html))
             If _object.nvl(dr("mailCcn"), "") <> "" Then mail.ndCcn = dr("mailCcn")
-            Dim dtAllegati As DataTable = _db.ndExeDT("select fileName, inLine from mail_allegati where id_padre=" & id)
+            Dim dtAllegati As DataTable = _db.ndExeDT("select fileName, inLine from " & _tableMailAllegatiName & " where id_padre=" & id)
             For Each dr1 As DataRow In dtAllegati.Rows
                 mail.ndAddAttachment(dr1("fileName"), dr1("inLine"))
             Next
@@ -480,18 +481,20 @@ Public Module ndMail
             Catch ex As Exception
                 Using cn As SqlClient.SqlConnection = _db.ndOpenCn
                     Dim tr = cn.BeginTransaction(IsolationLevel.RepeatableRead)
-                    Dim qr = New clsDbSqlRowQuery(_db, tr, "mail", False, New String() {"id"})
+                    Dim qr = New clsDbSqlRowQuery(_db, tr, _tableMailName, False, New String() {"id"})
                     qr("id", False, False) = id
                     qr("errorMsg", False, False) = ex.ToString
                     qr.ndExeUpdate()
                     tr.Commit()
                 End Using
                 Exit Sub
+            Finally
+                mail.ndBase.Dispose()
             End Try
 
             Using cn As SqlClient.SqlConnection = _db.ndOpenCn
                 Dim tr = cn.BeginTransaction(IsolationLevel.RepeatableRead)
-                Dim qr = New clsDbSqlRowQuery(_db, tr, "mail", False, New String() {"id"})
+                Dim qr = New clsDbSqlRowQuery(_db, tr, _tableMailName, False, New String() {"id"})
                 qr("id", False, False) = id
                 qr("sendDate", False, False) = Now
                 qr.ndExeUpdate()

@@ -50,70 +50,79 @@ Public Class clsModem
     Public Sub ndCall(ByVal num As String)
 
         semaforo.WaitOne()
-        If Not mySerialPort.IsOpen Then
-            mySerialPort.Open()
-        End If
-        Dim s As String
+        Try
+            If Not mySerialPort.IsOpen Then
+                mySerialPort.Open()
+            End If
+            Dim s As String
 
-        ' Commands are spaced by 500 ms, and the modem's replies are not read here.
-        Thread.Sleep(500)
+            ' Commands are spaced by 500 ms, and the modem's replies are not read here.
+            Thread.Sleep(500)
 
-        s = "ATZ0" & vbCr
-        mySerialPort.Write(s)
+            s = "ATZ0" & vbCr
+            mySerialPort.Write(s)
 
-        Thread.Sleep(500)
+            Thread.Sleep(500)
 
-        s = "AT&D0" & vbCr
-        mySerialPort.Write(s)
+            s = "AT&D0" & vbCr
+            mySerialPort.Write(s)
 
-        Thread.Sleep(500)
+            Thread.Sleep(500)
 
-        s = "ATDT" & num & vbCr
-        mySerialPort.Write(s)
+            s = "ATDT" & num & vbCr
+            mySerialPort.Write(s)
 
-        semaforo.Release()
+        Finally
+            semaforo.Release()
+        End Try
     End Sub
 
     Public Sub ndCloseCall()
 
 
         semaforo.WaitOne()
+        Try
 
-        If Not mySerialPort.IsOpen Then
-            mySerialPort.Open()
+            If Not mySerialPort.IsOpen Then
+                mySerialPort.Open()
+                Thread.Sleep(500)
+            End If
+
+            Dim s As String
+
+            s = "ATZ0" & vbCr
+            mySerialPort.Write(s)
+
             Thread.Sleep(500)
-        End If
 
-        Dim s As String
-
-        s = "ATZ0" & vbCr
-        mySerialPort.Write(s)
-
-        Thread.Sleep(500)
-
-        If Not mySerialPort.IsOpen Then
-            mySerialPort.Open()
-        End If
-        ' Caller ID is enabled again after the reset so the listener keeps receiving numbers.
-        s = "AT+VCID=1" & vbCr
-        mySerialPort.Write(s)
+            If Not mySerialPort.IsOpen Then
+                mySerialPort.Open()
+            End If
+            ' Caller ID is enabled again after the reset so the listener keeps receiving numbers.
+            s = "AT+VCID=1" & vbCr
+            mySerialPort.Write(s)
 
 
-        semaforo.Release()
+        Finally
+            semaforo.Release()
+        End Try
     End Sub
 
     Sub ndStartMonitor()
 
         'inizializzazione modem
         semaforo.WaitOne()
-        If Not mySerialPort.IsOpen Then
-            mySerialPort.Open()
-        End If
-        Dim s As String
-        ' Asks the modem to report caller numbers, which ndListen parses.
-        s = "AT+VCID=1" & vbCr
-        mySerialPort.Write(s)
-        semaforo.Release()
+        Try
+            If Not mySerialPort.IsOpen Then
+                mySerialPort.Open()
+            End If
+            Dim s As String
+            ' Asks the modem to report caller numbers, which ndListen parses.
+            s = "AT+VCID=1" & vbCr
+            mySerialPort.Write(s)
+        Finally
+            semaforo.Release()
+        End Try
 
         Dim nTh As New Thread(AddressOf ndListen)
         ' A background thread does not keep the process alive. The loop never exits on its

@@ -9,7 +9,9 @@ Public Class clsParMdb
         Dim cm As New OleDbCommand("", cn)
         cm.CommandText = "select " & nomeCampo & " from " & nomeTabella & " where " & nomeKey & "=@key"
         cm.Parameters.Add("@key", OleDbType.VarChar).Value = key
-        Return CType(cm.ExecuteScalar, Byte())
+        Dim res As Object = cm.ExecuteScalar
+        If res Is DBNull.Value Then Return Nothing
+        Return CType(res, Byte())
     End Function
 
     Public Sub ndWrite(ByVal nomeCampo As String, ByVal nomeTabella As String, ByVal nomeKey As String, ByVal key As String, ByVal value As Object)

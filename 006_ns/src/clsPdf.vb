@@ -16,6 +16,7 @@ Public Class clsPdf
     ''' _pdfWrapper.
     ''' </summary>
     Public Sub ndLoad(pdf As Byte())
+        If _pdfWrapper IsNot Nothing Then _pdfWrapper.Dispose()
         _pdfWrapper = New PDFLibNet.PDFWrapper("")
 
         Dim ms As New System.IO.MemoryStream(pdf)

@@ -109,8 +109,9 @@ Public Class clsRS
                                    Nothing,
                                    Nothing)
         Catch ex
-            ' Errors are shown in a message box and not rethrown.
+            ' Errors are shown in a message box and then rethrown.
             MsgBox(ex.Message)
+            Throw
         End Try
     End Sub
 

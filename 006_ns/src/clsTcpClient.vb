@@ -104,7 +104,11 @@ Public Class clsTcpClient(Of T)
         Dim msg As String
 
         While (True)
-            msg = ndTCPChannelRx.ndStreamR.ReadString
+            Try
+                msg = ndTCPChannelRx.ndStreamR.ReadString
+            Catch ex As IOException
+                Exit While
+            End Try
             RaiseEvent evMessageReceived(Me, msg)
         End While
     End Sub

@@ -50,9 +50,9 @@ Public Class clsDbSqlRowQuery
             Return _lstPar(parName).sqlParameter.Value
         End Get
         Set(ByVal value As Object)
-            ' This overload takes the column type from the table metadata, and the two optional
-            ' flags are not passed on.
-            par(parName, _db(_nomeTabBreve)(parName).ndSqlDbType) = value
+            ' This overload takes the column type from the table metadata and passes the two
+            ' optional flags on.
+            par(parName, _db(_nomeTabBreve)(parName).ndSqlDbType, flgExcludeFromUpdate, flgExcludeFromUpdateIfEmpty) = value
         End Set
     End Property
 
@@ -303,16 +303,19 @@ Public Class clsDbXls
     Public Function ndGetLstSheetName() As List(Of String)
         Dim lstSheetName As New List(Of String)
         Dim app As New Excel.Application
-        Dim xls As Excel.Workbook = app.Workbooks.Open(_xlsName)
+        Dim xls As Excel.Workbook = Nothing
+        Try
+            xls = app.Workbooks.Open(_xlsName)
 
 
-        For i As Integer = 1 To xls.Worksheets.Count
-            Dim sheet As Excel.Worksheet = xls.Worksheets(i)
-            lstSheetName.Add(sheet.Name)
-        Next
-
-        xls.Close()
-        app.Quit()
+            For i As Integer = 1 To xls.Worksheets.Count
+                Dim sheet As Excel.Worksheet = xls.Worksheets(i)
+                lstSheetName.Add(sheet.Name)
+            Next
+        Finally
+            If xls IsNot Nothing Then xls.Close()
+            app.Quit()
+        End Try
 
         Return lstSheetName
     End Function

@@ -87,7 +87,7 @@ Public Module ndFunzioniUtili
         If CF.Length = 11 Then
             ' Any 11-character input is judged only as a VAT number. The lowercasing above leaves
             ' digits unchanged.
-            Return ndIsPartitaIvaValida(CF)
+            Return consideraValidoSePartitaIva AndAlso ndIsPartitaIvaValida(CF)
         End If
 
         ' Deve essere un codice fiscale: 16 caratteri

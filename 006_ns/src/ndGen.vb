@@ -18,7 +18,7 @@ Public Module ndGen
             Implements IEqualityComparer(Of String).GetHashCode
             ' The hash must agree with Equals: keys that are equal ignoring case must give the
             ' same value.
-            Return obj.ToLower().GetHashCode()
+            Return StringComparer.OrdinalIgnoreCase.GetHashCode(obj)
         End Function
     End Class
 
@@ -102,7 +102,8 @@ Public Module ndGen
                     ElseIf dr.Table.Columns(i).DataType Is GetType(System.Byte()) Then
                         objCampo = New Byte() {}
                     ElseIf dr.Table.Columns(i).DataType Is GetType(System.DateTime) Then
-                        objCampo = New DateTime()
+                        ' Dates are stored as text by the writer, so they are read as a string.
+                        objCampo = New String("")
                     Else
                         ' Any other column type stops the read with an exception. Earlier columns
                         ' of the row are already assigned and the stream is left partly consumed.
@@ -111,6 +112,7 @@ Public Module ndGen
 
                     ' Legge il dato e assegna al corrispondente campo della riga
                     ndRead(objCampo)
+                    If dr.Table.Columns(i).DataType Is GetType(System.DateTime) Then objCampo = CDate(objCampo)
                     dr(i) = objCampo
 
                 End If
@@ -473,8 +475,8 @@ Public Module ndGen
         End Sub
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
-            ' Comparing with an object of another type throws instead of returning False.
-            If Not TypeOf obj Is cls2(Of T) Then Throw New Exception("Tipo non corretto")
+            ' Comparing with Nothing or an object of another type returns False.
+            If Not TypeOf obj Is cls2(Of T) Then Return False
             Dim other As cls2(Of T) = DirectCast(obj, cls2(Of T))
             Return el1.Equals(other.el1) AndAlso el2.Equals(other.el2)
         End Function

@@ -18,25 +18,29 @@ Public Module ndHtml
     End Property
 
     Public Sub ndDownloadFile(fileUrlSource As String, fileNameDest As String)
-        Dim client As New WebClient()
-        client.DownloadFile(fileUrlSource, fileNameDest)
+        Using client As New WebClient()
+            client.DownloadFile(fileUrlSource, fileNameDest)
+        End Using
     End Sub
 
     Public Function ndDownloadFileAsArray(fileUrlSource As String) As Byte()
-        Dim client As New WebClient()
-        Return client.DownloadData(fileUrlSource)
+        Using client As New WebClient()
+            Return client.DownloadData(fileUrlSource)
+        End Using
     End Function
 
     Public Sub ndDownloadFile(fileUrlSource As String, fileNameDest As String, userName As String, pwd As String)
-        Dim client As New WebClient()
-        ndAuthenticate(client, fileUrlSource, userName, pwd)
-        client.DownloadFile(fileUrlSource, fileNameDest)
+        Using client As New WebClient()
+            ndAuthenticate(client, fileUrlSource, userName, pwd)
+            client.DownloadFile(fileUrlSource, fileNameDest)
+        End Using
     End Sub
 
     Public Function ndDownloadFileAsArray(fileUrlSource As String, userName As String, pwd As String) As Byte()
-        Dim client As New WebClient()
-        ndAuthenticate(client, fileUrlSource, userName, pwd)
-        Return client.DownloadData(fileUrlSource)
+        Using client As New WebClient()
+            ndAuthenticate(client, fileUrlSource, userName, pwd)
+            Return client.DownloadData(fileUrlSource)
+        End Using
     End Function
 
     Public Function ndHtmlEncode(textToEncode As String, Optional flgReplaceCrLf As Boolean = True) As String

@@ -44,7 +44,7 @@ Public Module ndSystem
                                                                        ByVal dwLogonType As Integer,
                                                                        ByVal dwLogonProvider As Integer,
                                                                        ByRef phToken As IntPtr) As Boolean
-            Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Long) As Long
+            Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As IntPtr) As Long
 
             ''' <summary>
             ''' Translate throws if the SID cannot be mapped to an account name.
@@ -108,6 +108,8 @@ Public Module ndSystem
                     Return True
                 Catch ex As System.Exception
                     Return False
+                Finally
+                    objDSE.Dispose()
                 End Try
             End Function
 
@@ -131,13 +133,19 @@ Public Module ndSystem
                 Dim list As New List(Of String)
 
                 entry = New DirectoryEntry(String.Concat("LDAP://", domainName))
-                search = New DirectorySearcher(entry)
-                search.Filter = "(objectClass=computer)"
-                collection = search.FindAll
-                For i = 0 To collection.Count - 1
-                    ' Takes the first value of "name"; an entry without that property throws here.
-                    list.Add(collection(i).Properties("name")(0))
-                Next
+                Try
+                    search = New DirectorySearcher(entry)
+                    search.Filter = "(objectClass=computer)"
+                    collection = search.FindAll
+                    For i = 0 To collection.Count - 1
+                        ' Takes the first value of "name"; an entry without that property throws here.
+                        list.Add(collection(i).Properties("name")(0))
+                    Next
+                Finally
+                    If collection IsNot Nothing Then collection.Dispose()
+                    If search IsNot Nothing Then search.Dispose()
+                    entry.Dispose()
+                End Try
 
                 Return list
             End Function
@@ -148,14 +156,20 @@ Public Module ndSystem
                 Dim list As New List(Of String)
 
                 entry = New DirectoryEntry(String.Concat("LDAP://", domainName))
-                search = New DirectorySearcher(entry)
-                ' In Active Directory the computer class derives from user, so this filter also
-                ' returns computer accounts.
-                search.Filter = "(objectClass=user)"
-                collection = search.FindAll
-                For i = 0 To collection.Count - 1
-                    list.Add(collection(i).Properties("name")(0))
-                Next
+                Try
+                    search = New DirectorySearcher(entry)
+                    ' In Active Directory the computer class derives from user, so this filter also
+                    ' returns computer accounts.
+                    search.Filter = "(objectClass=user)"
+                    collection = search.FindAll
+                    For i = 0 To collection.Count - 1
+                        list.Add(collection(i).Properties("name")(0))
+                    Next
+                Finally
+                    If collection IsNot Nothing Then collection.Dispose()
+                    If search IsNot Nothing Then search.Dispose()
+                    entry.Dispose()
+                End Try
 
                 Return list
             End Function
@@ -350,9 +364,15 @@ Public Module ndSystem
                 End If
 
                 ' Returns the first matching disk only; no match throws.
-                For Each objManagDisco As ManagementBaseObject In searchCapDisco.Get
-                    Return CULng(objManagDisco("freeSpace"))
-                Next
+                Try
+                    Using risultatiDisco As ManagementObjectCollection = searchCapDisco.Get
+                        For Each objManagDisco As ManagementBaseObject In risultatiDisco
+                            Return CULng(objManagDisco("freeSpace"))
+                        Next
+                    End Using
+                Finally
+                    searchCapDisco.Dispose()
+                End Try
 
                 Throw New Exception("Lettura spazio libero sul disco " & disco & " appartenente al computer " & computer & " non riuscita; disco non trovato")
             End Function
@@ -395,6 +415,8 @@ Public Module ndSystem
                     End If
                     If pngReply.Status = IPStatus.Success Then ris = True
                 Catch ex As Exception
+                Finally
+                    pngSender.Dispose()
                 End Try
                 Return ris
             End Function

@@ -56,6 +56,11 @@ Public MustInherit Class clsUpdateSoftware_base
 
         If Not _byteArray.ndIsEqual(updateHash, currentHash) Then
             Dim updateFile() As Byte = _ws.ndGetUpdateFile(_software, {})
+            Dim downloadedHash() As Byte
+            Using sha As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create()
+                downloadedHash = sha.ComputeHash(updateFile)
+            End Using
+            If Not _byteArray.ndIsEqual(updateHash, downloadedHash) Then Return enIsToUpdate.undefined
             ndIO.ndWriteFile(_fullNameUpdateFile, updateFile, False)
         End If
 

@@ -30,12 +30,12 @@ Public Class clsLogToDbMdb
             ' placeholder order in the statement above.
             oleCmdIns.Parameters.Add("@logEntryType", OleDbType.SmallInt).Value = logEntryType
             oleCmdIns.Parameters.Add("@time", OleDbType.Date).Value = time
-            oleCmdIns.Parameters.Add("@hostName", OleDbType.VarChar).Value = hostName
-            oleCmdIns.Parameters.Add("@IP", OleDbType.VarChar).Value = IP
-            oleCmdIns.Parameters.Add("@source", OleDbType.VarChar).Value = source
-            oleCmdIns.Parameters.Add("@operation", OleDbType.VarChar).Value = operation
-            oleCmdIns.Parameters.Add("@msg", OleDbType.VarChar).Value = msg
-            oleCmdIns.Parameters.Add("@details", OleDbType.VarChar).Value = details
+            oleCmdIns.Parameters.Add("@hostName", OleDbType.VarChar).Value = _object.nvl(hostName, "")
+            oleCmdIns.Parameters.Add("@IP", OleDbType.VarChar).Value = _object.nvl(IP, "")
+            oleCmdIns.Parameters.Add("@source", OleDbType.VarChar).Value = _object.nvl(source, "")
+            oleCmdIns.Parameters.Add("@operation", OleDbType.VarChar).Value = _object.nvl(operation, "")
+            oleCmdIns.Parameters.Add("@msg", OleDbType.VarChar).Value = _object.nvl(msg, "")
+            oleCmdIns.Parameters.Add("@details", OleDbType.VarChar).Value = _object.nvl(details, "")
             ' A missing byte array and a duration of -1 are stored as NULL. -1 is the "no
             ' duration" marker, while 0 is stored as 0.
             oleCmdIns.Parameters.Add("@data", OleDbType.VarBinary).Value = IIf(IsNothing(data), DBNull.Value, data)

@@ -89,6 +89,10 @@ Public Class pdfViewer
         pb.Location = New Point(0, 0)
     End Sub
 
+    Private Sub picImage_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pb.MouseDown
+        m_PanStartPoint = New Point(e.X, e.Y)
+    End Sub
+
     Private Sub picImage_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pb.MouseUp
         Cursor = Cursors.Default
     End Sub

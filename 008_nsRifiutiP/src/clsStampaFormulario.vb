@@ -167,7 +167,7 @@ Public Class clsStampaFormulario
         End If
 
         'Stato fisico
-        Select Case DRformulario("statoFisico")
+        Select Case Val(_object.nvl(DRformulario("statoFisico"), ""))
             Case 1
                 valori.Add("$statoFisico1$", "X")
                 valori.Add("$statoFisico2$", " ")
@@ -188,6 +188,11 @@ Public Class clsStampaFormulario
                 valori.Add("$statoFisico2$", " ")
                 valori.Add("$statoFisico3$", " ")
                 valori.Add("$statoFisico4$", "X")
+            Case Else
+                valori.Add("$statoFisico1$", " ")
+                valori.Add("$statoFisico2$", " ")
+                valori.Add("$statoFisico3$", " ")
+                valori.Add("$statoFisico4$", " ")
         End Select
 
 

@@ -32,8 +32,8 @@ Module modMUD
             cmd.Parameters.Add("@da", SqlDbType.DateTime).Value = da
             cmd.Parameters.Add("@a", SqlDbType.DateTime).Value = a
             Dim dt As DataTable = db.fnExeDT(cmd)
-            ' Rows run 0 to 2000 and columns 0 to 20, so output past row index 2000 raises an
-            ' index exception. Each code block takes 4 rows plus one per receiver and one per
+            ' Rows start at 0 to 2000 and columns 0 to 20; the rows grow when a block needs more.
+            ' Each code block takes 4 rows plus one per receiver and one per
             ' transporter.
             Dim x(2000, 20) As String
             Dim riga As Integer = 0
@@ -50,6 +50,7 @@ Module modMUD
                 cmd.Parameters.Add("@cer", SqlDbType.VarChar).Value = dr("cer")
                 cmd.Parameters.Add("@statoFisico", SqlDbType.SmallInt).Value = dr("statoFisico")
                 Dim dtTra As DataTable = db.fnExeDT(cmd)
+                x = ndAllarga(x, riga + 4 + dtDes.Rows.Count + dtTra.Rows.Count)
                 x(riga, 0) = dr("cer")
                 x(riga, 1) = ndStatoFisico(dr("statoFisico"))
                 x(riga, 2) = dr("totKg")
@@ -81,6 +82,13 @@ Module modMUD
         End Using
 
     End Sub
+
+    Private Function ndAllarga(x(,) As String, righe As Integer) As String(,)
+        If x.GetLength(0) >= righe Then Return x
+        Dim n(Math.Max(righe, x.GetLength(0) * 2) - 1, x.GetLength(1) - 1) As String
+        Array.Copy(x, n, x.Length)
+        Return n
+    End Function
 
     Private Function ndStatoFisico(statoFisico As Integer) As String
         ndStatoFisico = nvl(db.fnExeScalar("Select value from _list where nameList='statoFisico' and code=" & statoFisico), "")
@@ -114,6 +122,11 @@ Module modMUD
         ' A one-dimensional array is written as a single column.
         If arr.Rank = 1 Then
             numCols = 1
+            Dim col2D As Object(,) = New Object(numRows - 1, 0) {}
+            For i = 0 To numRows - 1
+                col2D(i, 0) = arr.GetValue(arr.GetLowerBound(0) + i)
+            Next
+            arr = col2D
         Else
             numCols = arr.GetLength(1)
         End If

@@ -65,7 +65,7 @@ Public Module clsDati_Client
                                     ' For example decimal(10,2) leaves 8 integer digits, so values
                                     ' of 100000000 or more are flagged.
                                     Dim nDigit As Integer = specCampo.numPrecision - specCampo.numScale
-                                    If System.Convert.ToDouble(dr(campo)) >= Math.Pow(10, nDigit) Then
+                                    If Math.Abs(System.Convert.ToDouble(dr(campo))) >= Math.Pow(10, nDigit) Then
                                         ris.lstCampiErrori.Add(dr("id"), campo, "Valore troppo grande", False)
                                     End If
                                 End If

@@ -49,13 +49,16 @@ Public Class clsCustomException
 
     Public Sub New(message As String)
         MyBase.New(message)
+        Me._message = message
     End Sub
     Public Sub New(ByVal message As String, ByVal ex As Exception)
         MyBase.New(message, ex)
+        Me._message = message
     End Sub
 
     ' This constructor is needed for serialization.
     Public Sub New(info As SerializationInfo, context As StreamingContext)
+        MyBase.New(info, context)
         _message = info.GetString("_message")
         _stackTrace = info.GetString("_stackTrace")
         _source = info.GetString("_source")
@@ -77,7 +80,7 @@ Public Class clsCustomException
 
     Public Overrides ReadOnly Property StackTrace() As String
         Get
-            Return _stackTrace
+            Return If(_stackTrace, MyBase.StackTrace)
         End Get
     End Property
 

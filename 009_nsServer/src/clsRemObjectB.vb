@@ -363,7 +363,7 @@ Public Class clsRemObjectB
 
         Dim tipoOperazione As clsFunzioniCustom.enTipoOperazione = clsFunzioniCustom.enTipoOperazione.modifica
 
-        If _object.nvl(_DbTransaction.ndExeScalar(t, "select count(*) from " & par.dati.nomeTabella & " where id=" & par.dati.id), 0) = 0 Then
+        If _object.nvl(_DbTransaction.ndExeScalar(t, "select count(*) from [" & par.dati.nomeTabella.Replace("]", "]]") & "] where id=" & par.dati.id), 0) = 0 Then
             isNew = True
             tipoOperazione = clsFunzioniCustom.enTipoOperazione.nuovo
         End If
@@ -449,7 +449,7 @@ Public Class clsRemObjectB
             For Each campo In lstCampiO
                 If dati.lstRecord(0).Table.Columns.Contains(campo) = True Then
                     For Each dr In dati.lstRecord
-                        If dr.Table.Columns.Contains("deleted") = True AndAlso CBool(nvl(dr("deleted"), False)) = False Then
+                        If dr.Table.Columns.Contains("deleted") = False OrElse CBool(nvl(dr("deleted"), False)) = False Then
                             If campoVuoto(dr(campo), dr.Table.Columns(campo).DataType) Then
                                 ris.Add(dr("id"), campo, "Campo obbligatorio", False)
                             End If
@@ -569,7 +569,7 @@ Public Class clsRemObjectB
                     Dim userInfo = app.lstUser.Item(ticket)
 
                     Dim SQL As String = "insert into _doc (id, name, extension, id_users__create, id_users__modify, dateCreate, dateModify, size, compress) values (@id, @name, @extension, @id_users__create, @id_users__modify, @dateCreate, @dateModify, @size, @compress)"
-                    Dim cmd As New SqlClient.SqlCommand(SQL)
+                    Dim cmd As New SqlClient.SqlCommand(SQL, cn, t)
                     cmd.Parameters.Add("@id", SqlDbType.BigInt).Value = id
                     cmd.Parameters.Add("@name", SqlDbType.VarChar).Value = fINfo.Name.Substring(0, fINfo.Name.Length - fINfo.Extension.Length)
                     cmd.Parameters.Add("@extension", SqlDbType.VarChar).Value = fINfo.Extension
@@ -585,11 +585,13 @@ Public Class clsRemObjectB
                     Dim strDbname = db.getDbName & "_DOC"
                     SQL = "insert into " & strDbname & ".dbo._doc (id, data) values (@id, @data)"
 
-                    cmd = New SqlClient.SqlCommand(SQL)
+                    cmd = New SqlClient.SqlCommand(SQL, cn, t)
                     cmd.Parameters.Add("@id", SqlDbType.BigInt).Value = id
                     cmd.Parameters.Add("@data", SqlDbType.Binary).Value = par.data
 
                     db.fnExeNonQuery(cmd)
+
+                    t.Commit()
 
                     Return ris
 
@@ -986,7 +988,7 @@ Public Class clsRemObjectB
         Public Sub fnScriviFile(nomeFile As String)
             Dim dest As New System.IO.FileInfo(nomeFile)
             System.IO.Directory.CreateDirectory(dest.DirectoryName)
-            Dim s As IO.FileStream = dest.OpenWrite
+            Dim s As IO.FileStream = dest.Open(IO.FileMode.Create, IO.FileAccess.Write)
 
             s.Write(ndFile, 0, ndFile.Length)
             s.Close()

@@ -161,7 +161,7 @@ Public Class ServerTests
     End Sub
 
     <Fact>
-    Public Sub Formulario_RefusedWithoutCodiceCliente_AcceptedWhenTheTestSetsIt()
+    Public Sub Formulario_RefusedWithoutCodiceCliente_OrWithoutItsStatoFisico_AcceptedWithBoth()
         Dim lstPar As New Dictionary(Of String, Object) From {{"tipoRecord", 1}}
         Dim f = s.fnNew("formulari", lstPar)
         f("dataRegistrazione") = Now.Date
@@ -169,6 +169,10 @@ Public Class ServerTests
         f("quantitaKg") = 100
         modAvvio.config.ndLstItem.Remove("codiceCliente")
         Dim ris = s.fnSave(f, lstPar)
+        Assert.Equal(clsRemObjectB.enEsitoSalvataggio.erroriNeiCampi, ris.esitoSalvataggio)
+        Assert.Contains(ris.lstCampiErrori.Cast(Of ns.nsDB.clsCampoErrore)(), Function(e) e.colName = "statoFisico")
+        f("statoFisico") = 1
+        ris = s.fnSave(f, lstPar)
         Assert.Equal(clsRemObjectB.enEsitoSalvataggio.erroriNeiCampi, ris.esitoSalvataggio)
         Assert.Contains(ris.lstCampiErrori.Cast(Of ns.nsDB.clsCampoErrore)(), Function(e) e.descr.Contains("codice cliente"))
         modAvvio.config("codiceCliente") = "demoND184362012"

@@ -177,7 +177,9 @@ Public Class clsSqlDb_Server
 			' All inserts run as one batch inside the caller's transaction t, with every added
 			' parameter attached.
 			cmd = New SqlClient.SqlCommand(qry.ToString, t.Connection, t)
-			cmd.Parameters.AddRange(lstParameter.Values.ToArray)
+			For Each p As SqlClient.SqlParameter In lstParameter.Values
+				cmd.Parameters.Add(CType(CType(p, ICloneable).Clone(), SqlClient.SqlParameter))
+			Next
 			db.fnExeNonQuery(cmd)
 
 		End Sub

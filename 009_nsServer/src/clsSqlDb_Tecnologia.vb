@@ -74,7 +74,10 @@ Public MustInherit Class clsSqlDb_Tecnologia
         ' as a child or as a top-level table.
         Dim dr As DataRow = tab(nomeTabella).newRowEx(blnFiglio)
 
-        fnExeReader(lst, cmd, Nothing)
+        ' The rows are read inside the caller's transaction.
+        For Each r As DataRow In fnExeDT(cmd, t).Rows
+            lst.Add(r.ItemArray)
+        Next
         ' A fresh detached row is made after each add so that every list entry is a distinct
         ' DataRow. Reusing dr would overwrite every entry with the last record.
         For Each rec As Object() In lst
@@ -359,8 +362,8 @@ Public Class clsSqlTab_Tecnologia
                     Dim tName As String = colName.Substring(3, l)
                     If tName.Equals("Padre", StringComparison.OrdinalIgnoreCase) Then
                         ' id_Padre points to the table named by the part of this name before the
-                        ' first underscore. A name without an underscore makes Substring throw.
-                        myLstFK.Add(colName, myDb(name.Substring(0, name.IndexOf("_"))))
+                        ' last underscore. A name without an underscore makes Substring throw.
+                        myLstFK.Add(colName, myDb(name.Substring(0, name.LastIndexOf("_"))))
                     Else
                         If myDb.lstTab.ContainsKey(tName) Then
                             myLstFK.Add(colName, myDb.tab(tName))

@@ -2,7 +2,7 @@ Imports nsClient.modAvvio
 Imports Xunit
 
 ''' <summary>
-''' The DDT job (issue 13) as a user does it in the running client, behind the expiry check, on the
+''' The DDT job as a user does it in the running client, behind the expiry check, on the
 ''' real server: the DDT button, the list, the edit form with its pickers and articoli grid, Salva,
 ''' Modifica, Stampa through the Word stand-in.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports nsClient.modAvvio
 Imports Xunit
 
 ''' <summary>
-''' The MUD job (issue 14) as a user runs it, behind the expiry check, on the real server: the MUD
+''' The MUD job as a user runs it, behind the expiry check, on the real server: the MUD
 ''' button, the year typed in the InputBox, the sums written into a new workbook that the Excel
 ''' stand-in shows (writes to its output folder).
 ''' The scarichi (formulari with tipoRecord 2) are written with SQL by the test: a formulari save

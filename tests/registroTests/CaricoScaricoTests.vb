@@ -4,7 +4,7 @@ Imports Xunit
 Imports nsClient.modAvvio
 
 ''' <summary>
-''' Issue 11: the carico/scarico register (frmAvvio, Carico/Scarico) as a user works it, behind the expiry check, on
+''' The carico/scarico register (frmAvvio, Carico/Scarico) as a user works it, behind the expiry check, on
 ''' the real server: Nuovo through the chooser, Salva and the server's rules, Modifica, Elimina, Duplica, Stampa
 ''' formulario.
 ''' </summary>

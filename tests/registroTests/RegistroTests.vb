@@ -5,7 +5,7 @@ Imports Xunit
 Imports nsClient.modAvvio
 
 ''' <summary>
-''' Issue 12: printing the carico/scarico register (frmVCaricoScarico, "Stampa registro C/S") and cancelling a print
+''' Printing the carico/scarico register (frmVCaricoScarico, "Stampa registro C/S") and cancelling a print
 ''' (Amministrazione, Annulla stampa registro), behind the expiry check, on the real server and the Office stand-in.
 ''' Numbers are given to every operation still unnumbered, so each test first prints what others left unnumbered,
 ''' then checks the numbers that follow.

@@ -31,8 +31,8 @@ Public Class clsFormulari
     Dim tipoRecord = CType(par, clsCustomPar).lstPar("tipoRecord")
     ris.lstDefault.Add("tipoRecord", tipoRecord)
     ris.lstDefault.Add("dataRegistrazione", Now.Date)
-    ' When a record is opened for editing outside a save, it loses its register number and gets
-    ' today's dates, so the checks on printed records no longer apply to it.
+    ' A copy (Edit, the hooks' name for duplica) made outside a save starts without a register
+    ' number and with today's dates.
     If Not par.blnSalva AndAlso par.tipoOperazione = clsFunzioniCustom.enTipoOperazione.Edit Then
       dati.record("nRegistrazione") = DBNull.Value
       dati.record("dataRegistrazione") = Now.Date
@@ -74,7 +74,8 @@ Public Class clsFormulari
 
     End Select
 
-    ' On Add, a record that already has a register number gets every column locked.
+    ' A stored record read for editing (Add, the hooks' name for modifica) that already has a
+    ' register number gets every column locked.
     If par.tipoOperazione = clsFunzioniCustom.enTipoOperazione.Add Then
       If Not IsDBNull(dati.record("nRegistrazione")) Then
         For Each col In dati.getColumnsInfo

@@ -68,20 +68,16 @@ Public MustInherit Class clsSqlDb_Tecnologia
             cmd = "select convert(bit,0) created, * from " & nomeTabella & " where " & where
         End If
 
-        Dim lst As New List(Of Object())
         ' The column layout is fixed by the first call for this table. Later calls with a
         ' different blnFiglio get the same cached columns, so a table should always be read either
         ' as a child or as a top-level table.
         Dim dr As DataRow = tab(nomeTabella).newRowEx(blnFiglio)
 
-        ' The rows are read inside the caller's transaction.
-        For Each r As DataRow In fnExeDT(cmd, t).Rows
-            lst.Add(r.ItemArray)
-        Next
-        ' A fresh detached row is made after each add so that every list entry is a distinct
-        ' DataRow. Reusing dr would overwrite every entry with the last record.
-        For Each rec As Object() In lst
-            dr.ItemArray = rec
+        ' The rows are read inside the caller's transaction. A fresh detached row is made after
+        ' each add so that every list entry is a distinct DataRow. Reusing dr would overwrite every
+        ' entry with the last record.
+        For Each rec As DataRow In fnExeDT(cmd, t).Rows
+            dr.ItemArray = rec.ItemArray
             ris.Add(dr)
             dr = tab(nomeTabella).newRowEx(blnFiglio)
         Next

@@ -122,11 +122,6 @@ Module modMUD
         ' A one-dimensional array is written as a single column.
         If arr.Rank = 1 Then
             numCols = 1
-            Dim col2D As Object(,) = New Object(numRows - 1, 0) {}
-            For i = 0 To numRows - 1
-                col2D(i, 0) = arr.GetValue(arr.GetLowerBound(0) + i)
-            Next
-            arr = col2D
         Else
             numCols = arr.GetLength(1)
         End If

@@ -148,9 +148,32 @@ Public Module _byteArray
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ndDeserialize(ByVal flusso() As Byte) As Object
         Dim formatter As New BinaryFormatter
+        formatter.Binder = New clsBinderValoriSemplici
         Dim ms As New System.IO.MemoryStream(flusso)
         Return formatter.Deserialize(ms)
     End Function
+
+    ''' <summary>
+    ''' Lets the binary formatter build plain values alone (primitive types, String, Decimal, Date, TimeSpan, Guid,
+    ''' DBNull), arrays of them and the generic lists and dictionaries that hold them: any other type is refused, as
+    ''' it could run code of its own while it is rebuilt from bytes that someone else wrote.
+    ''' </summary>
+    Friend Class clsBinderValoriSemplici
+        Inherits Runtime.Serialization.SerializationBinder
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim t As Type = Type.GetType(typeName & ", " & assemblyName, True)
+            If Not fnAmmesso(t) Then Throw New Runtime.Serialization.SerializationException("Tipo " & t.FullName & " non ammesso")
+            Return t
+        End Function
+
+        Private Function fnAmmesso(t As Type) As Boolean
+            If t.IsArray Then Return fnAmmesso(t.GetElementType)
+            If t.Assembly IsNot GetType(Object).Assembly Then Return False
+            If t.Namespace = "System.Collections.Generic" Then Return t.GetGenericArguments.All(AddressOf fnAmmesso)
+            Return t.IsPrimitive OrElse {GetType(Object), GetType(String), GetType(Decimal), GetType(Date), GetType(TimeSpan), GetType(Guid), GetType(DBNull)}.Contains(t)
+        End Function
+    End Class
 
     <System.Runtime.CompilerServices.Extension()> _
     Public Function ndResizeImg(ByRef imgArr() As Byte, ByVal newWidth As Integer, ByVal fileType As Drawing.Imaging.ImageFormat, Optional ByVal compositingQuality As System.Drawing.Drawing2D.CompositingQuality = System.Drawing.Drawing2D.CompositingQuality.HighQuality,

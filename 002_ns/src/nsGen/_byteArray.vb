@@ -70,6 +70,7 @@ Public Module _byteArray
    <Obsolete("ndDeserialize")>
    Public Function fnDeserialize(ByVal flusso() As Byte) As Object
       Dim b As New BinaryFormatter
+      b.Binder = New clsBinderValoriSemplici
       Dim m As New MemoryStream(flusso)
       Return b.Deserialize(m)
    End Function

@@ -20,9 +20,10 @@ Public Class clsTcpListener(Of T)
 
     End Sub
     Private Sub ndAccept()
+        Dim tcpCl As TcpClient = Nothing
 att1:
         Try
-            Dim tcpCl As TcpClient = Me._tcpListener.AcceptTcpClient()
+            tcpCl = Me._tcpListener.AcceptTcpClient()
 
             Dim th = New System.Threading.Thread(AddressOf Me.ndAccept)
             th.IsBackground = True
@@ -33,16 +34,25 @@ att1:
             Select Case tcpChnType
                 Case enTcpChannelType.serverToClient
                     Dim tcpChn As clsTcpChannel(Of T) = Me.ndNewClient(tcpCl)
-                    Me.lstClientRx.Add(tcpChn.ndId, tcpChn)
+                    SyncLock Me.lstClientRx
+                        Me.lstClientRx.Add(tcpChn.ndId, tcpChn)
+                    End SyncLock
                 Case enTcpChannelType.clientToServer
                     Dim tcpChn As clsTcpChannel(Of T) = Me.ndNewClient(tcpCl)
-                    Me.lstClientTx.Add(tcpChn.ndId, tcpChn)
+                    SyncLock Me.lstClientTx
+                        Me.lstClientTx.Add(tcpChn.ndId, tcpChn)
+                    End SyncLock
                     Me.ndTcpListener(tcpChn)
             End Select
 
         Catch ex As Exception
             Dim log As New nsLog.clsLogToWindowsEvent(nsLog.enLogEntryType._1_debug)
             log.ndWrite(nsLog.enLogEntryType._4_errore, Now, "", "", "ndCore", "clsTcpListener.ndAccept", "", ex.ToString, Nothing, 0D)
+            If Not IsNothing(tcpCl) Then
+                ' the client was accepted, so the next acceptor is running already: this one closes the client and ends
+                tcpCl.Close()
+                Exit Sub
+            End If
 
             Threading.Thread.Sleep(60000)
             GoTo att1
@@ -51,7 +61,8 @@ att1:
     End Sub
     Private Function ndNewClient(ByVal cl As TcpClient) As clsTcpChannel(Of T)
 
-        Dim _BinReaderID As New BinaryReader(New BufferedStream(cl.GetStream))
+        ' Unbuffered: the channel's own reader must get the bytes that follow the id.
+        Dim _BinReaderID As New BinaryReader(cl.GetStream)
 
         Dim id As Object
         If GetType(T) Is GetType(System.Int32) Then
@@ -76,6 +87,16 @@ att1:
                 msg = c.ndStreamR.ReadString
             Catch ex As IOException
                 'ricevuto quando il socket è chiuso correttamente. Non è un errore !
+                ' The client is gone: both its channels are closed and forgotten, so that it can connect again.
+                Dim rx As clsTcpChannel(Of T) = Nothing
+                SyncLock Me.lstClientTx
+                    Me.lstClientTx.Remove(c.ndId)
+                End SyncLock
+                SyncLock Me.lstClientRx
+                    If Me.lstClientRx.TryGetValue(c.ndId, rx) Then Me.lstClientRx.Remove(c.ndId)
+                End SyncLock
+                c.ndTcp.Close()
+                If Not IsNothing(rx) Then rx.ndTcp.Close()
                 Exit Sub
             End Try
 
@@ -93,9 +114,11 @@ att1:
 
     Public Sub ndSendMessage(ByVal msg As String)
 
-        For Each cl As clsTcpChannel(Of T) In Me.lstClientRx.Values
-            Me.ndSendMessage(msg, cl)
-        Next
+        SyncLock Me.lstClientRx
+            For Each cl As clsTcpChannel(Of T) In Me.lstClientRx.Values
+                Me.ndSendMessage(msg, cl)
+            Next
+        End SyncLock
 
     End Sub
     Public Sub ndSendMessage(ByVal msg As String, ByVal lstId As List(Of T))
@@ -107,7 +130,10 @@ att1:
     End Sub
     Public Sub ndSendMessage(ByVal msg As String, ByVal id As T)
 
-        Dim cl As clsTcpChannel(Of T) = Me.lstClientRx(id)
+        Dim cl As clsTcpChannel(Of T)
+        SyncLock Me.lstClientRx
+            cl = Me.lstClientRx(id)
+        End SyncLock
         Me.ndSendMessage(msg, cl)
     End Sub
 

@@ -125,13 +125,13 @@ Public Class frmMChangePassword
             app.msgBox("Le due password inserite sono differenti.", enMsgType.errore, enMsgButton.Ok)
 
         Else
-            Dim pwdNuo As Byte() = _byteArray.ndHashSHA1(_string.ndToByteArray(oldPassword.ndDataValue, enTextEncoding.Unicode))
+            Dim pwdNuo As Byte() = _byteArray.ndHashSHA1(_string.ndToByteArray(oldPassword.ndDataValue, enTextEncoding.UTF8))
             Dim pwdVec As Object = db.fnExeScalar("select [password] from _users where id=" & dati.record("id_users"))
             If _object.ndIsEqual(pwdNuo, pwdVec, False) = False Then
                 oldPassword.setErr(New nsControls.clsErrore(nsControls.enTipoErrore.errore, "La vecchia password non è corretta."))
                 app.msgBox("La vecchia password non è corretta.", enMsgType.errore, enMsgButton.Ok)
             Else
-                Dim pwd As Byte() = _byteArray.ndHashSHA1(_string.ndToByteArray(newPassword1.ndDataValue, enTextEncoding.Unicode))
+                Dim pwd As Byte() = _byteArray.ndHashSHA1(_string.ndToByteArray(newPassword1.ndDataValue, enTextEncoding.UTF8))
 
                 Dim sqlQry As String = "Update _users set [password]=@pwd "
                 If _byteArray.ndIsEqual(pwd, pwdNuo) = False Then 'imposto la data inizio validità solo se è stata cambiata la pwd

@@ -337,6 +337,9 @@ Public Module ndMail
                 att.ContentType.MediaType = mediaType
                 _mail.Attachments.Add(att)
             Next
+            Dim ccn As String = ""
+            reader.ndRead(ccn)
+            If ccn <> "" Then ndCcn = ccn
         End Sub
 
         Public Sub GetObjectData(ByVal info As runtime.Serialization.SerializationInfo, ByVal context As runtime.Serialization.StreamingContext) Implements runtime.Serialization.ISerializable.GetObjectData
@@ -362,6 +365,7 @@ Public Module ndMail
                 att.ContentStream.Read(bytes, 0, bytes.Length)
                 writer.ndWrite(bytes)
             Next
+            writer.ndWrite(ndCcn)
             info.AddValue("data", writer.ndData)
         End Sub
     End Class
@@ -458,7 +462,18 @@ Public Module ndMail
                         qrMailAllegati("id", False, False) = _db.ndNewId
                         qrMailAllegati("id_Padre", False, False) = id
                         qrMailAllegati("nRiga", False, False) = i
-                        qrMailAllegati("fileName", False, False) = CType(allegato.ContentStream, IO.FileStream).Name
+                        Dim fileName As String
+                        If TypeOf allegato.ContentStream Is IO.FileStream Then
+                            fileName = CType(allegato.ContentStream, IO.FileStream).Name
+                        Else
+                            ' an attachment held in memory (as in a deserialized mail) is queued as a file of its own
+                            fileName = IO.Path.Combine(IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, IO.Path.GetRandomFileName)).FullName, IO.Path.GetFileName(allegato.Name))
+                            Using fs As New IO.FileStream(fileName, IO.FileMode.CreateNew)
+                                allegato.ContentStream.Position = 0
+                                allegato.ContentStream.CopyTo(fs)
+                            End Using
+                        End If
+                        qrMailAllegati("fileName", False, False) = fileName
                         qrMailAllegati("inLine", False, False) = allegato.ContentDisposition.Inline
                         qrMailAllegati.ndExeInsert()
                     Next

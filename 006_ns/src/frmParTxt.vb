@@ -39,13 +39,23 @@ Public Class frmParTxt
     Private Sub btnSalva_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSalva.Click
         Dim dgRow As DataGridViewRow
 
-        ' The dictionary is rebuilt from the grid, skipping the new-row placeholder. A repeated
-        ' key makes Add throw after Clear, so nothing is saved.
-        _ParTxt.ndLstItem.Clear()
+        ' The dictionary is rebuilt from the grid, skipping the new-row placeholder. The grid is
+        ' read into a new dictionary first: a key left empty or repeated leaves the parameters as
+        ' they were, and nothing is saved. An empty value is saved as "".
+        Dim lst As New Dictionary(Of String, String)(_ParTxt.ndLstItem.Comparer)
         For Each dgRow In dgv.Rows
             If Not dgRow.IsNewRow Then
-                _ParTxt.ndLstItem.Add(dgRow.Cells("key").Value, dgRow.Cells("value").Value)
+                Dim key As String = CStr(_object.nvl(dgRow.Cells("key").Value, "")).Trim
+                If key = "" OrElse lst.ContainsKey(key) Then
+                    MsgBox("Chiave vuota o ripetuta: """ & key & """", MsgBoxStyle.Exclamation, "Attenzione")
+                    Exit Sub
+                End If
+                lst.Add(key, _object.nvl(dgRow.Cells("value").Value, ""))
             End If
+        Next
+        _ParTxt.ndLstItem.Clear()
+        For Each kvp As KeyValuePair(Of String, String) In lst
+            _ParTxt.ndLstItem.Add(kvp.Key, kvp.Value)
         Next
         _ParTxt.ndSave()
         blnSave = False

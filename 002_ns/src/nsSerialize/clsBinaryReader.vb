@@ -149,6 +149,11 @@ Namespace nsSerialize
 			' digits.
 			tDate = DateTime.ParseExact(strDate, "yyyyMMdd HHmmssfff", Nothing)
 		End Sub
+		Sub fnLeggi(ByRef tTimeSpan As TimeSpan)
+			' The writer's text: the days and a dot only when there are days, then hours, minutes,
+			' seconds and milliseconds ("1.020304005", "020000000").
+			tTimeSpan = TimeSpan.ParseExact(br.ReadString, {"hhmmssfff", "d\.hhmmssfff"}, Nothing)
+		End Sub
 		Sub fnLeggi(ByRef arrByte() As Byte)
 			Dim nLen As Int32 = br.ReadInt32
 			arrByte = br.ReadBytes(nLen)

@@ -88,7 +88,7 @@ Public Module modAvvio
 		app.user = _Modulo.ui.Resolve(Of clsUserInfo)()
 		_Modulo.ui.RegisterInstance(Of nsControls.clsUserInfo)(app.user)
 		app.user.fnInitialize(-1, "", infoConnRis.ticket, infoConnRis.lstLogin)
-		pwd = _byteArray.ndToStr(_byteArray.ndDecrypt(infoConnRis.infoDb.pwdCrypt))
+		pwd = _byteArray.ndToStr(_byteArray.ndDecrypt(infoConnRis.infoDb.pwdCrypt), ndEnum.enTextEncoding.UTF8)
 
 		' -- imposto nome database
 		istanza = infoConnRis.infoDb.istanza

@@ -102,7 +102,7 @@ Public Module _string
     ''' </summary>
     ''' <param name="str"></param>
     ''' <returns></returns>
-    ''' <remarks>Utilizza il formato ascii 8bit</remarks>
+    ''' <remarks>Utilizza il formato UTF-8</remarks>
     <Runtime.CompilerServices.Extension()> _
     Public Function ndCrypt(str As String) As Byte()
         Return ndCrypt(str, costanti.k2, costanti.i2)
@@ -115,11 +115,10 @@ Public Module _string
     ''' <param name="k">Chiave</param>
     ''' <param name="i">Vettore d'inizializzazione</param>
     ''' <returns></returns>
-    ''' <remarks>Utilizza il formato ascii 8bit</remarks>
+    ''' <remarks>Utilizza il formato UTF-8, che per un testo ASCII dà gli stessi byte</remarks>
     <Runtime.CompilerServices.Extension()> _
     Public Function ndCrypt(str As String, k() As Byte, i() As Byte) As Byte()
-        ' Text passes through ASCII first, so non-ASCII characters are encrypted as "?".
-        Dim c() As Byte = ndToByteArray(str, ndEnum.enTextEncoding.ASCII)
+        Dim c() As Byte = ndToByteArray(str, ndEnum.enTextEncoding.UTF8)
         Return _byteArray.ndCrypt(c, k, i)
     End Function
 

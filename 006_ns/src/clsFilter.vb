@@ -311,7 +311,7 @@ Public Class clsFilterAnd
         Dim lst As New List(Of clsFilter)
         ' Flattens the tree into its leaf filters in order, dropping the and/or structure.
         For Each f As iFilter In _lstFilter
-            f.ndLstFilter(lst)
+            If Not IsNothing(f) Then f.ndLstFilter(lst)
         Next
         Return lst
 
@@ -322,7 +322,7 @@ Public Class clsFilterAnd
     ''' </summary>
     Private Function ndLstFilter(lst As System.Collections.Generic.List(Of clsFilter)) As System.Collections.Generic.List(Of clsFilter) Implements iFilter.ndLstFilter
         For Each f As iFilter In _lstFilter
-            f.ndLstFilter(lst)
+            If Not IsNothing(f) Then f.ndLstFilter(lst)
         Next
         Return lst
     End Function
@@ -404,7 +404,7 @@ Public Class clsFilterOr
 
         Dim lst As New List(Of clsFilter)
         For Each f As iFilter In _lstFilter
-            f.ndLstFilter(lst)
+            If Not IsNothing(f) Then f.ndLstFilter(lst)
         Next
         Return lst
 
@@ -415,7 +415,7 @@ Public Class clsFilterOr
     ''' </summary>
     Private Function ndLstFilter(lst As System.Collections.Generic.List(Of clsFilter)) As System.Collections.Generic.List(Of clsFilter) Implements iFilter.ndLstFilter
         For Each f As iFilter In _lstFilter
-            f.ndLstFilter(lst)
+            If Not IsNothing(f) Then f.ndLstFilter(lst)
         Next
         Return lst
     End Function

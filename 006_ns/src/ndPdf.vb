@@ -52,7 +52,8 @@ Public Module ndPdf
     End Function
 
     ''' <summary>
-    ''' The source is read with the owner password, then written again through a stamper.
+    ''' The source is read with the owner password, then written again through a stamper, without
+    ''' encryption.
     ''' </summary>
     Function ndDecrypt(filePdf() As Byte, ownerPwd As String) As Byte()
         'decrypt PDF
@@ -60,7 +61,6 @@ Public Module ndPdf
         Dim pdfReader As PdfReader = New PdfReader(filePdf, _string.ndToByteArray(ownerPwd, ndEnum.enTextEncoding.ASCII))
         Dim ms As MemoryStream = New MemoryStream(filePdf.Length)
         Dim pdfStamper As PdfStamper = New PdfStamper(pdfReader, ms)
-        pdfStamper.SetEncryption(Nothing, Nothing, 0, False)
         pdfStamper.Close()
 
         pdfReader.Close()

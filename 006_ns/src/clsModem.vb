@@ -19,6 +19,8 @@ Public Class clsModem
 
     Private mySerialPort As New SerialPort
     Private semaforo As Semaphore
+    ' False once ndClosePort has closed the port: the listener then ends, until ndStartMonitor starts it again.
+    Private monitorAttivo As Boolean
 
     Public ndLstPar As New Dictionary(Of String, Object)(New ndGen.clsCaseInsensitiveEqualityComparer)
 
@@ -124,18 +126,25 @@ Public Class clsModem
             semaforo.Release()
         End Try
 
+        monitorAttivo = True
         Dim nTh As New Thread(AddressOf ndListen)
-        ' A background thread does not keep the process alive. The loop never exits on its
-        ' own.
+        ' A background thread does not keep the process alive. The loop ends only after
+        ' ndClosePort.
         nTh.IsBackground = True
         nTh.Start()
 
     End Sub
 
     Sub ndClosePort()
-        If mySerialPort.IsOpen Then
-            mySerialPort.Close()
-        End If
+        semaforo.WaitOne()
+        Try
+            monitorAttivo = False
+            If mySerialPort.IsOpen Then
+                mySerialPort.Close()
+            End If
+        Finally
+            semaforo.Release()
+        End Try
     End Sub
 
     Private Sub ndListen()
@@ -150,6 +159,7 @@ Public Class clsModem
                 ' The semaphore is held for one ReadLine, up to 6 seconds, so ndCall may wait
                 ' that long.
                 semaforo.WaitOne()
+                If Not monitorAttivo Then Exit Do
                 If Not mySerialPort.IsOpen Then
                     mySerialPort.Open()
                 End If

@@ -52,6 +52,16 @@ Public Class UtentiTests
         Dim g = fnAvvia(c, nome, "Nabucco.1")
         Assert.True(fnVoce(g, "mnuAmministrazione").Available)
 
+        ' the user changes the password: the old one is recognized, the new one stored as the login checks it
+        Dim cp As New nsClient.frmMChangePassword(id)
+        cp.Show()
+        Application.DoEvents()
+        fnScrivi(cp, "oldPassword", "Nabucco.1")
+        fnScrivi(cp, "newPassword1", "Aida.2")
+        fnScrivi(cp, "newPassword2", "Aida.2")
+        Assert.Contains("Password cambiata con successo", String.Join(" | ", fnMessaggi(Sub() cp.bttSalva.PerformClick())))
+        Assert.Equal(ns._byteArray.ndHashSHA1(ns._string.ndToByteArray("Aida.2", ns.ndEnum.enTextEncoding.UTF8)), nsClient.modAvvio.db.fnExeScalar("select password from _users where id = " & id))
+
         ' Elimina
         fnClick(g, "btnUsers")
         v = fnForm(Of nsRifiutiP.frmVUsers)()

@@ -74,8 +74,26 @@ Public Class NsDatiTests
         Return cl
     End Function
 
+    ''' <summary>Whether the server has a channel to send to the client with that id.</summary>
+    Private Function fnRegistrato(server As ns.clsTcpListener(Of Int32), id As Integer) As Boolean
+        Try
+            server.ndSendMessage("", id)
+            Return True
+        Catch ex As KeyNotFoundException
+            Return False
+        End Try
+    End Function
+
+    Private Sub fnAttendi(condizione As Func(Of Boolean), perche As String)
+        Dim fine As Date = Now.AddSeconds(10)
+        Do Until condizione()
+            Assert.True(Now < fine, perche)
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+
     <Fact>
-    Public Sub Tcp_TheFirstMessageComesWithTheHandshake_TheServerAnswers_AClientGoneConnectsAgain()
+    Public Sub Tcp_TheFirstMessageComesWithTheHandshake_TheServerAnswers_AClientGoneConnectsAgain_ATakenIdIsClosed()
         Const porta As Integer = 18089
         Dim server As New ns.clsTcpListener(Of Int32)(porta)
         Dim ricevuti As New Concurrent.BlockingCollection(Of String)
@@ -90,17 +108,14 @@ Public Class NsDatiTests
             Assert.Equal("chiudi", New BinaryReader(rx.GetStream).ReadString)
             rx.Close()
             tx.Close()
-            ' once the server has seen the client go, it has no channel for its id
-            Dim fine As Date = Now.AddSeconds(10)
-            Do
-                Try
-                    server.ndSendMessage("x", 7)
-                Catch ex As KeyNotFoundException
-                    Exit Do
-                End Try
-                Assert.True(Now < fine, "the channels of a client gone are kept")
-                Threading.Thread.Sleep(100)
-            Loop
+            fnAttendi(Function() Not fnRegistrato(server, 7), "the channels of a client gone are kept")
         Next
+
+        ' a second client with an id that is taken is closed
+        Dim primo = fnCanale(porta, ns.enTcpChannelType.serverToClient, 9)
+        fnAttendi(Function() fnRegistrato(server, 9), "the client is not registered")
+        Dim doppio = fnCanale(porta, ns.enTcpChannelType.serverToClient, 9)
+        doppio.ReceiveTimeout = 10000
+        Assert.Equal(0, doppio.GetStream.Read(New Byte(0) {}, 0, 1))
     End Sub
 End Class

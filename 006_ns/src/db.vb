@@ -389,7 +389,7 @@ Public Class clsDbXls
                             ' Every value is sent as a string and converted by the server to the
                             ' column type. An empty cell can't become a number or a date, so for a
                             ' column that isn't text it is sent as Nothing (NULL, or the column's default).
-                            If IsDBNull(row(c)) AndAlso Array.IndexOf({SqlDbType.Char, SqlDbType.NChar, SqlDbType.VarChar, SqlDbType.NVarChar, SqlDbType.Text, SqlDbType.NText}, fields(f).ndSqlDbType) < 0 Then
+                            If IsDBNull(row(c)) AndAlso _enumSpecifici.ndGetTypeCategory(fields(f).ndSqlDbType) <> ndEnum.enTypeCategory.testo Then
                                 rq.par(nomeCol) = Nothing
                             Else
                                 rq.par(nomeCol) = CStr(_object.nvl(row(c), ""))
